@@ -1,0 +1,212 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class fSQLAzure
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.txtPort = New System.Windows.Forms.TextBox()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.btnClose = New System.Windows.Forms.Button()
+        Me.label5 = New System.Windows.Forms.Label()
+        Me.connectBtn = New System.Windows.Forms.Button()
+        Me.password = New System.Windows.Forms.TextBox()
+        Me.label3 = New System.Windows.Forms.Label()
+        Me.userid = New System.Windows.Forms.TextBox()
+        Me.label2 = New System.Windows.Forms.Label()
+        Me.server = New System.Windows.Forms.TextBox()
+        Me.label1 = New System.Windows.Forms.Label()
+        Me.txtDatabase = New System.Windows.Forms.TextBox()
+        Me.Label7 = New System.Windows.Forms.Label()
+        Me.SuspendLayout()
+        '
+        'Label6
+        '
+        Me.Label6.Font = New System.Drawing.Font("Times New Roman", 8.25!, System.Drawing.FontStyle.Italic, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label6.ForeColor = System.Drawing.Color.Gray
+        Me.Label6.Location = New System.Drawing.Point(53, 31)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Size = New System.Drawing.Size(327, 16)
+        Me.Label6.TabIndex = 50
+        Me.Label6.Text = "Example: SQLserver"
+        '
+        'txtPort
+        '
+        Me.txtPort.BackColor = System.Drawing.Color.LavenderBlush
+        Me.txtPort.Location = New System.Drawing.Point(418, 8)
+        Me.txtPort.Name = "txtPort"
+        Me.txtPort.Size = New System.Drawing.Size(57, 20)
+        Me.txtPort.TabIndex = 39
+        Me.txtPort.Text = "1433"
+        Me.txtPort.Visible = False
+        '
+        'Label4
+        '
+        Me.Label4.Location = New System.Drawing.Point(387, 10)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(30, 16)
+        Me.Label4.TabIndex = 49
+        Me.Label4.Text = "Port:"
+        Me.Label4.Visible = False
+        '
+        'btnClose
+        '
+        Me.btnClose.BackColor = System.Drawing.Color.DeepPink
+        Me.btnClose.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnClose.ForeColor = System.Drawing.Color.White
+        Me.btnClose.Location = New System.Drawing.Point(400, 99)
+        Me.btnClose.Name = "btnClose"
+        Me.btnClose.Size = New System.Drawing.Size(75, 23)
+        Me.btnClose.TabIndex = 44
+        Me.btnClose.Text = "C&lose"
+        Me.btnClose.UseVisualStyleBackColor = False
+        '
+        'label5
+        '
+        Me.label5.Location = New System.Drawing.Point(8, 103)
+        Me.label5.Name = "label5"
+        Me.label5.Size = New System.Drawing.Size(64, 16)
+        Me.label5.TabIndex = 48
+        Me.label5.Text = "Database"
+        Me.label5.Visible = False
+        '
+        'connectBtn
+        '
+        Me.connectBtn.BackColor = System.Drawing.Color.CornflowerBlue
+        Me.connectBtn.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.connectBtn.ForeColor = System.Drawing.Color.White
+        Me.connectBtn.Location = New System.Drawing.Point(400, 72)
+        Me.connectBtn.Name = "connectBtn"
+        Me.connectBtn.Size = New System.Drawing.Size(75, 23)
+        Me.connectBtn.TabIndex = 43
+        Me.connectBtn.Text = "C&onnect"
+        Me.connectBtn.UseVisualStyleBackColor = False
+        '
+        'password
+        '
+        Me.password.BackColor = System.Drawing.Color.LavenderBlush
+        Me.password.Location = New System.Drawing.Point(264, 55)
+        Me.password.Name = "password"
+        Me.password.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
+        Me.password.Size = New System.Drawing.Size(116, 20)
+        Me.password.TabIndex = 41
+        '
+        'label3
+        '
+        Me.label3.Location = New System.Drawing.Point(202, 57)
+        Me.label3.Name = "label3"
+        Me.label3.Size = New System.Drawing.Size(56, 16)
+        Me.label3.TabIndex = 47
+        Me.label3.Text = "Password:"
+        '
+        'userid
+        '
+        Me.userid.BackColor = System.Drawing.Color.LavenderBlush
+        Me.userid.Location = New System.Drawing.Point(56, 55)
+        Me.userid.Name = "userid"
+        Me.userid.Size = New System.Drawing.Size(120, 20)
+        Me.userid.TabIndex = 40
+        '
+        'label2
+        '
+        Me.label2.Location = New System.Drawing.Point(8, 57)
+        Me.label2.Name = "label2"
+        Me.label2.Size = New System.Drawing.Size(48, 16)
+        Me.label2.TabIndex = 46
+        Me.label2.Text = "User Id:"
+        '
+        'server
+        '
+        Me.server.BackColor = System.Drawing.Color.LavenderBlush
+        Me.server.Location = New System.Drawing.Point(56, 8)
+        Me.server.Name = "server"
+        Me.server.Size = New System.Drawing.Size(324, 20)
+        Me.server.TabIndex = 38
+        Me.server.Text = "localhost"
+        '
+        'label1
+        '
+        Me.label1.Location = New System.Drawing.Point(8, 4)
+        Me.label1.Name = "label1"
+        Me.label1.Size = New System.Drawing.Size(48, 27)
+        Me.label1.TabIndex = 45
+        Me.label1.Text = "Server/ Instance:"
+        '
+        'txtDatabase
+        '
+        Me.txtDatabase.BackColor = System.Drawing.Color.LavenderBlush
+        Me.txtDatabase.Location = New System.Drawing.Point(78, 102)
+        Me.txtDatabase.Name = "txtDatabase"
+        Me.txtDatabase.Size = New System.Drawing.Size(302, 20)
+        Me.txtDatabase.TabIndex = 42
+        '
+        'Label7
+        '
+        Me.Label7.Font = New System.Drawing.Font("Times New Roman", 8.25!, System.Drawing.FontStyle.Italic, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label7.ForeColor = System.Drawing.Color.Gray
+        Me.Label7.Location = New System.Drawing.Point(56, 76)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Size = New System.Drawing.Size(327, 16)
+        Me.Label7.TabIndex = 51
+        Me.Label7.Text = "Example: UserID"
+        '
+        'fSQLAzure
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.LavenderBlush
+        Me.ClientSize = New System.Drawing.Size(484, 148)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.Label7)
+        Me.Controls.Add(Me.txtDatabase)
+        Me.Controls.Add(Me.Label6)
+        Me.Controls.Add(Me.txtPort)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.btnClose)
+        Me.Controls.Add(Me.label5)
+        Me.Controls.Add(Me.connectBtn)
+        Me.Controls.Add(Me.password)
+        Me.Controls.Add(Me.label3)
+        Me.Controls.Add(Me.userid)
+        Me.Controls.Add(Me.label2)
+        Me.Controls.Add(Me.server)
+        Me.Controls.Add(Me.label1)
+        Me.Name = "fSQLAzure"
+        Me.Text = "SQLAzure"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents Label6 As Label
+    Friend WithEvents txtPort As TextBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents btnClose As Button
+    Friend WithEvents label5 As Label
+    Friend WithEvents connectBtn As Button
+    Friend WithEvents password As TextBox
+    Friend WithEvents label3 As Label
+    Friend WithEvents userid As TextBox
+    Friend WithEvents label2 As Label
+    Friend WithEvents server As TextBox
+    Friend WithEvents label1 As Label
+    Friend WithEvents txtDatabase As TextBox
+    Friend WithEvents Label7 As Label
+End Class
