@@ -120,7 +120,7 @@ Partial Public Class fMySQL
         End Try
 
         Try
-            dbType = _dbType.mySQL
+            dbType = DBTypeEnum.MySQL
             fParent.paStatusLabel.Text = "Left Click on a table name to see its contents - Right Click on a table name to see its structure"
             System.Windows.Forms.Application.DoEvents()
             reader = command.ExecuteReader

@@ -1,7 +1,7 @@
 Partial Public Class fParent
     Inherits System.Windows.Forms.Form
 
-    Private Sub OpenMySQLToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub OpenMySQLToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenMySQLToolStripMenuItem.Click
 
         'Retain the MDI form
         DBView.Visible = False
@@ -28,7 +28,7 @@ Partial Public Class fParent
 
     End Sub
 
-    Private Sub OpenSQLServerToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub OpenSQLServerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenSQLServerToolStripMenuItem.Click
         'Retain the MDI form
         DBView.Visible = False
 
@@ -173,7 +173,7 @@ Partial Public Class fParent
             Application.DoEvents()
 
             ' dbType is set only after the tree has been filled without error.
-            dbType = DBEngineType.ODBC
+            dbType = DBTypeEnum.ODBC
 
             Cursor = Cursors.Default
         Catch ex As Exception

@@ -80,9 +80,9 @@ Partial Public Class fParent
                 dbPath = System.Windows.Forms.Application.StartupPath
                 ' Guarantees a trailing backslash, then strips a 6-character "FILE:\" prefix. For
                 ' example, "FILE:\C:\App\" becomes "C:\App\".
-                If Right(dbPath, 1) <> "\" Then dbPath = dbPath & "\"
-                If Left(UCase(dbPath), 6) = "FILE:\" Then
-                    dbPath = Right(dbPath, Len(dbPath) - 6)
+                If Strings.Right(dbPath, 1) <> "\" Then dbPath = dbPath & "\"
+                If Strings.Left(UCase(dbPath), 6) = "FILE:\" Then
+                    dbPath = Strings.Right(dbPath, Len(dbPath) - 6)
                 End If
             End If
         Catch ex As Exception
@@ -239,7 +239,7 @@ Partial Public Class fParent
     ''' Each call lowers opacity by 0.01. At a 15 ms interval, fading from full opacity takes about
     ''' 100 ticks, or roughly 1.5 s.
     ''' </summary>
-    Private Sub paTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub paTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles paTimer.Tick
         If Me.Opacity > 0.01 Then
             Me.Opacity = Me.Opacity - 0.01
         Else
@@ -251,7 +251,7 @@ Partial Public Class fParent
         Me.Close()
     End Sub
 
-    Private Sub OpenMSAccessToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenMSAccessToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OpenMSAccessToolStripMenuItem.Click
         Dim ans As String = 2
 
         DBView.Visible = False
@@ -277,9 +277,9 @@ RED2o:
         If Len(dbPath) = 0 Then
             dbPath = System.Environment.GetFolderPath(SpecialFolder.Personal)
         End If
-        If Right(dbPath, 1) <> "\" Then dbPath = dbPath & "\"
-        If Left(UCase(dbPath), 6) = "FILE:\" Then
-            dbPath = Right(dbPath, Len(dbPath) - 6)
+        If Strings.Right(dbPath, 1) <> "\" Then dbPath = dbPath & "\"
+        If Strings.Left(UCase(dbPath), 6) = "FILE:\" Then
+            dbPath = Strings.Right(dbPath, Len(dbPath) - 6)
         End If
 
         With Me.paOpenFile
@@ -336,6 +336,42 @@ RED4:
             GoTo RED3
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' The chosen item's text is the limit that TableData and ExportData read: "All", "100" ... "1000".
+    ''' </summary>
+    Private Sub RecordsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllToolStripMenuItem.Click,
+            ToolStripMenuItem100.Click, ToolStripMenuItem200.Click, ToolStripMenuItem300.Click, ToolStripMenuItem400.Click, ToolStripMenuItem500.Click,
+            ToolStripMenuItem600.Click, ToolStripMenuItem700.Click, ToolStripMenuItem800.Click, ToolStripMenuItem900.Click, ToolStripMenuItem1000.Click
+        TopNN = CType(sender, ToolStripMenuItem).Text
+        For Each item As ToolStripMenuItem In RecordsToolStripMenuItem.DropDownItems
+            item.Checked = item Is sender
+        Next
+    End Sub
+
+    Private Sub TimeOutForReadToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimeOutForReadToolStripMenuItem.Click
+        Dim sAnswer As String = InputBox("Enter the time out for reading a table, in seconds", "Time out for read", TimeOut)
+        If IsNumeric(sAnswer) Then TimeOut = sAnswer
+    End Sub
+
+    Private Sub KeepODBCdbToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KeepODBCdbToolStripMenuItem.Click
+        KeepODBCdbToolStripMenuItem.Checked = Not KeepODBCdbToolStripMenuItem.Checked
+    End Sub
+
+    ''' <summary>
+    ''' A child window has closed: lay the remaining ones out again, as fData_Shown does.
+    ''' </summary>
+    Private Sub tileTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tileTimer.Tick
+        tileTimer.Enabled = False
+        Select Case LastTile
+            Case 2
+                TileVerticallyToolStripMenuItem_Click(sender, e)
+            Case 3
+                CascadeToolStripMenuItem_Click(sender, e)
+            Case Else
+                TileHorizontallyToolStripMenuItem_Click(sender, e)
+        End Select
     End Sub
 
 End Class

@@ -256,4 +256,36 @@ Partial Public Class fSQLSVR
         Me.Hide()
 
     End Sub
+
+    ''' <summary>
+    ''' Opens the chosen database on the dialog's server with its sign-in and fills the tree with its
+    ''' tables.
+    ''' </summary>
+    Private Sub databaseList_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        Dim csb As New SqlClient.SqlConnectionStringBuilder With {.DataSource = server.Text, .InitialCatalog = databaseList.Text,
+                                                                 .UserID = userid.Text, .Password = password.Text}
+        Try
+            If Not (cnSQLSvr Is Nothing) Then
+                If cnSQLSvr.State = ConnectionState.Open Then cnSQLSvr.Close()
+            End If
+            cnSQLSvr = New SqlClient.SqlConnection(csb.ConnectionString)
+            cnSQLSvr.Open()
+            dbPath = "\" & databaseList.Text & "."
+            dbType = DBTypeEnum.SQLServer
+            fParent.DBView.Nodes("ndDB").Nodes.Clear()
+            fParent.DBView.Width = 100
+            fParent.DBView.Nodes("ndDB").Text = databaseList.Text
+            If Len(fParent.DBView.Nodes("ndDB").Text) + 140 > fParent.DBView.Width Then fParent.DBView.Width = Len(fParent.DBView.Nodes("ndDB").Text) + 140
+            For Each oRow As DataRow In cnSQLSvr.GetSchema("Tables", New String() {Nothing, Nothing, Nothing, "BASE TABLE"}).Rows
+                fParent.DBView.Nodes("ndDB").Nodes.Add(oRow("TABLE_NAME").ToString())
+            Next
+            fParent.DBView.Nodes("ndDB").Expand()
+            fParent.DBView.Visible = True
+            fParent.TreeScrollBar()
+            fParent.paStatusLabel.Text = "Left Click on a table name to see its contents - Right Click on a table name to see its structure"
+            Me.Hide()
+        Catch ex As Exception
+            msgBox.Box(ex.Message, "Bad Connection", msgBox.BtnOK, msgBox.IdExclamation)
+        End Try
+    End Sub
 End Class

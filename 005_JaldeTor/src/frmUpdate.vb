@@ -768,21 +768,27 @@ OutOfVerChk:
   End Sub
 
   Public Sub SetUser(ByVal vUser As String)
+    UserName = vUser
   End Sub
 
   Public Sub SetWebAddr(ByVal vWebAddr As String)
+    FTPaddr = vWebAddr
   End Sub
 
   Public Sub SetPassword(ByVal vPassWord As String)
+    Pwd = vPassWord
   End Sub
 
   Public Sub SetPath01(ByVal vPath01 As String)
+    FTPpath01 = vPath01
   End Sub
 
   Public Sub SetPath02(ByVal vPath02 As String)
+    FTPpath02 = vPath02
   End Sub
 
   Public Sub SetPortNumber(ByVal vPortNumber As String)
+    PortNum = vPortNumber
   End Sub
   Public Function GetStandalone() As String
     GetStandalone = CStr(Stopper)
