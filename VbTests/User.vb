@@ -68,13 +68,3 @@ Friend Class User
     End Sub
 End Class
 
-Friend Module Program
-    ''' <summary>
-    ''' The program's main window: its default instance, as the program's own code reaches it.
-    ''' </summary>
-    Public ReadOnly Property Main As TalvaLor.fParent
-        Get
-            Return TalvaLor.My.MyProject.Forms.fParent
-        End Get
-    End Property
-End Module

@@ -35,7 +35,7 @@ Public Class Workbooks
         Return book
     End Function
 
-    Public Function Item(Index As Integer) As Workbook
+    Public Shadows Function Item(Index As Integer) As Workbook
         Return Me(Index - 1)
     End Function
 End Class
@@ -86,7 +86,7 @@ Public Class Worksheets
         Return sheet
     End Function
 
-    Public Function Item(Index As Integer) As Worksheet
+    Public Shadows Function Item(Index As Integer) As Worksheet
         Return Me(Index - 1)
     End Function
 End Class
