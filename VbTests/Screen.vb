@@ -18,10 +18,11 @@ Friend Module Screen
     ''' <summary>
     ''' Clicks the table's node in the tree with the mouse button, as DBView's NodeMouseClick hands it on.
     ''' </summary>
-    Public Sub ClickTable(name As String, button As MouseButtons)
-        Dim node As TreeNode = Main.DBView.Nodes("ndDB").Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = name)
+    Public Sub ClickTable(name As String, button As MouseButtons, Optional window As TalvaLor.fParent = Nothing)
+        If window Is Nothing Then window = Main
+        Dim node As TreeNode = window.DBView.Nodes("ndDB").Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = name)
         GetType(TalvaLor.fParent).GetMethod("DBView_NodeMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).
-            Invoke(Main, {Main.DBView, New TreeNodeMouseClickEventArgs(node, button, 1, 0, 0)})
+            Invoke(window, {window.DBView, New TreeNodeMouseClickEventArgs(node, button, 1, 0, 0)})
     End Sub
 
     ''' <summary>

@@ -21,9 +21,7 @@ Friend Class User
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If f.Visible AndAlso f.Modal AndAlso Not handled.Contains(f) AndAlso steps.Count > 0 Then
                 handled.Add(f)
-                tmr.Stop()
                 steps.Dequeue()(f)
-                tmr.Start()
             End If
         Next
     End Sub

@@ -38,17 +38,19 @@ namespace DAO
       /// </summary>
       public Database OpenDatabase(string Name, object Options, object ReadOnly, string Connect)
       {
-         OdbcConnection conn = new OdbcConnection(Regex.Replace(Connect, "^ODBC;", "", RegexOptions.IgnoreCase));
+         string odbc = Regex.Replace(Connect, "^ODBC;", "", RegexOptions.IgnoreCase);
+         OdbcConnection conn = new OdbcConnection(odbc);
          conn.ConnectionTimeout = engine.LoginTimeout;
          conn.Open();
-         return new Database(conn);
+         return new Database(conn, odbc);
       }
    }
 
    public class Database
    {
       readonly OdbcConnection conn;
-      internal Database(OdbcConnection conn) { this.conn = conn; }
+      readonly string odbc;
+      internal Database(OdbcConnection conn, string odbc) { this.conn = conn; this.odbc = odbc; }
 
       public List<TableDef> TableDefs
       {
@@ -61,13 +63,14 @@ namespace DAO
             SQLAllocHandle(2, env, out dbc);
             try
             {
-               if (SQLDriverConnect(dbc, IntPtr.Zero, conn.ConnectionString, -3, IntPtr.Zero, 0, IntPtr.Zero, 0) > 1)
+               if (SQLDriverConnect(dbc, IntPtr.Zero, odbc, -3, IntPtr.Zero, 0, IntPtr.Zero, 0) < 0)
                   throw new InvalidOperationException("SQLDriverConnect failed");
                SQLAllocHandle(3, dbc, out stmt);
-               SQLTables(stmt, null, 0, null, 0, null, 0, null, 0);
+               SQLTables(stmt, conn.Database, -3, null, 0, null, 0, null, 0);
                StringBuilder name = new StringBuilder(256);
                IntPtr size;
-               while (SQLFetch(stmt) <= 1)
+               short fetched;
+               while ((fetched = SQLFetch(stmt)) == 0 || fetched == 1)
                {
                   SQLGetData(stmt, 3, 1, name, (IntPtr)name.Capacity, out size);
                   list.Add(new TableDef { Name = name.ToString() });

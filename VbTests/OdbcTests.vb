@@ -1,0 +1,49 @@
+Imports TalvaLor
+
+Public Class OdbcTests
+
+    Private Shared Function LogOn(password As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim dialog As frmODBCLogon = DirectCast(f, frmODBCLogon)
+                   dialog.cboDSN.Text = "(None)"
+                   dialog.txtDriver.Text = "MariaDB Unicode"
+                   dialog.txtServer.Text = "localhost"
+                   dialog.txtUID.Text = "tester"
+                   dialog.txtPWD.Text = password
+                   dialog.txtDatabase.Text = TestDb
+                   dialog.cmdOK.PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub OpenOdbcByDriverListsTheSourcesTablesAndKeepsTheValues()
+        MakeTestDatabase()
+        Main.Show()
+        Using New User(LogOn("tester"))
+            Main.OpenODBCToolStripMenuItem.PerformClick()
+        End Using
+        Assert.Equal({"colors", "items"}, Main.DBView.Nodes("ndDB").Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).OrderBy(Function(t) t))
+        Assert.Equal(TestDb, Main.DBView.Nodes("ndDB").Text)
+        Assert.Equal(CInt(modMain.DBTypeEnum.ODBC), modMain.dbType)
+        Assert.True(Main.KeepODBCdbToolStripMenuItem.Enabled)
+        LoadRegistrySettings()
+        Assert.Equal("MariaDB Unicode", gsODBCDriver)
+        Assert.Equal("(None)", gsODBCDatasource)
+    End Sub
+
+    <Fact>
+    Public Sub ARightClickCopiesTheTablesFieldsIntoTheScratchDatabase()
+        ' A window of its own: the error leaves its tree's click handler busy, as it would end the program.
+        Dim window As New fParent
+        MakeTestDatabase()
+        window.Show()
+        Using New User(LogOn("tester"))
+            window.OpenODBCToolStripMenuItem.PerformClick()
+        End Using
+        If IO.File.Exists("C:/Temp/MELSAVIA ODBC Data.accdb") Then IO.File.Delete("C:/Temp/MELSAVIA ODBC Data.accdb")
+        ' The scratch copy is then read through OleDb, which Mono does not implement.
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() ClickTable("colors", MouseButtons.Right, window))
+        Assert.True(TypeOf ex.InnerException Is NotImplementedException, ex.InnerException.ToString())
+        Assert.True(IO.File.Exists("C:/Temp/MELSAVIA ODBC Data.accdb"))
+    End Sub
+End Class
