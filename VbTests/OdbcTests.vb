@@ -32,6 +32,18 @@ Public Class OdbcTests
     End Sub
 
     <Fact>
+    Public Sub AWrongPasswordShowsItsMessageAndNoTree()
+        Main.Show()
+        Main.DBView.Nodes("ndDB").Nodes.Add("left over")
+        Using New User(LogOn("wrong"), User.Click("OK"))
+            Main.OpenODBCToolStripMenuItem.PerformClick()
+        End Using
+        Assert.Contains("Access denied", User.Messages.Single())
+        Assert.Null(gdbCurrentDB)
+        Assert.Empty(Main.DBView.Nodes("ndDB").Nodes)
+    End Sub
+
+    <Fact>
     Public Sub ARightClickCopiesTheTablesFieldsIntoTheScratchDatabase()
         ' A window of its own: the error leaves its tree's click handler busy, as it would end the program.
         Dim window As New fParent

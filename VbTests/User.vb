@@ -21,7 +21,9 @@ Friend Class User
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If f.Visible AndAlso f.Modal AndAlso Not handled.Contains(f) AndAlso steps.Count > 0 Then
                 handled.Add(f)
-                steps.Dequeue()(f)
+                ' Posted, so that a window the step opens runs its own loop outside this tick.
+                Dim stepNow As Action(Of Form) = steps.Dequeue()
+                f.BeginInvoke(Sub() stepNow(f))
             End If
         Next
     End Sub
