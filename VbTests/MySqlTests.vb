@@ -2,7 +2,7 @@ Imports TalvaLor
 
 Public Class MySqlTests
 
-    Private Shared Sub LogOn(f As Form)
+    Friend Shared Sub LogOn(f As Form)
         Dim dialog As fMySQL = DirectCast(f, fMySQL)
         dialog.server.Text = "localhost"
         dialog.txtPort.Text = "3306"
@@ -22,6 +22,7 @@ Public Class MySqlTests
         End Using
         Assert.Equal({"colors", "items"}, Main.DBView.Nodes("ndDB").Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).OrderBy(Function(t) t))
         Assert.Equal("localhost", GetSetting("MELSAVIA DB Utility", "MySQL", "Server", ""))
+        Assert.True(Main.Enabled)
 
         Main.ToolStripMenuItem100.PerformClick()
         ClickTable("items", MouseButtons.Left)

@@ -22,6 +22,8 @@ Partial Public Class fParent
         DBView.Width = 100
 
         fMySQL.ShowDialog()
+        ' Mono leaves the other windows disabled when a modal dialog ends by hiding itself.
+        Enabled = True
 
         fMySQL.Close()
         fMySQL.Dispose()
@@ -47,6 +49,8 @@ Partial Public Class fParent
 
 
         fSQLSVR.ShowDialog()
+        ' Mono leaves the other windows disabled when a modal dialog ends by hiding itself.
+        Enabled = True
 
     End Sub
 
@@ -223,6 +227,8 @@ Partial Public Class fParent
 
 
         fSQLAzure.ShowDialog()
+        ' Mono leaves the other windows disabled when a modal dialog ends by hiding itself.
+        Enabled = True
     End Sub
 
     Private Sub PrintToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PrintToolStripMenuItem.Click

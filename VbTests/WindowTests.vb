@@ -1,0 +1,59 @@
+Imports TalvaLor
+
+Public Class WindowTests
+
+    <Fact>
+    Public Sub TheWindowLayoutIsKeptWhenAChildCloses()
+        MakeTestDatabase()
+        Main.Show()
+        Using New User(AddressOf MySqlTests.LogOn)
+            Main.OpenMySQLToolStripMenuItem.PerformClick()
+        End Using
+        ClickTable("items", MouseButtons.Left)
+        ClickTable("colors", MouseButtons.Left)
+        ClickTable("colors", MouseButtons.Right)
+        Assert.Equal(1, modMain.LastTile)
+        Main.TileVerticallyToolStripMenuItem.PerformClick()
+        Assert.Equal(2, modMain.LastTile)
+        Main.CascadeToolStripMenuItem.PerformClick()
+        Assert.Equal(3, modMain.LastTile)
+        Assert.All(Main.MdiChildren, Sub(child) Assert.True(child.Left >= Main.DBView.Width, "left"))
+
+        Dim columns As fDoc = Main.MdiChildren.OfType(Of fDoc)().Single()
+        columns.Close()
+        Assert.True(columns.IsDisposed)
+        Assert.True(Main.tileTimer.Enabled, "timer")
+        Dim waited As Integer = 0
+        While Main.tileTimer.Enabled AndAlso waited < 50
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+            waited += 1
+        End While
+        Assert.False(Main.tileTimer.Enabled)
+        Assert.Equal(3, modMain.LastTile)
+        CloseChildren()
+    End Sub
+
+    <Fact>
+    Public Sub TheProgramStartsToItsMainWindowAndASecondLaunchHandsOverToIt()
+        SaveSetting("JaldeTor", "TalvaLor", "Last", Format(Now, "yyyy-MM-dd"))
+        Dim exe As String = GetType(fParent).Assembly.Location
+        Dim start As New ProcessStartInfo("mono", """" & exe & """") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = IO.Path.GetDirectoryName(exe)}
+        start.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using first As Process = Process.Start(start)
+            Try
+                ' fParent_Load's start-up mail is the first thing the program writes; its host is out of reach here.
+                Dim line As Task(Of String) = first.StandardOutput.ReadLineAsync()
+                Assert.True(line.Wait(60000))
+                Assert.StartsWith("Mail 'TBF DB Utility' not sent", line.Result)
+                Using second As Process = Process.Start(start)
+                    Assert.True(second.WaitForExit(20000))
+                End Using
+                Assert.False(first.HasExited)
+            Finally
+                first.Kill()
+            End Try
+        End Using
+    End Sub
+End Class
