@@ -36,6 +36,16 @@ Public Class WindowTests
 
     <Fact>
     Public Sub TheProgramStartsToItsMainWindowAndASecondLaunchHandsOverToIt()
+        ' The main window comes back at its saved place and size.
+        SaveSetting("TBF DB Utility", "Parent", "Top", 40)
+        SaveSetting("TBF DB Utility", "Parent", "Left", 60)
+        SaveSetting("TBF DB Utility", "Parent", "Width", 908)
+        SaveSetting("TBF DB Utility", "Parent", "Height", 677)
+        Dim window As New fParent
+        window.Show()
+        Assert.Equal(New Drawing.Rectangle(60, 40, 908, 677), window.Bounds)
+        window.Hide()
+
         SaveSetting("JaldeTor", "TalvaLor", "Last", Format(Now, "yyyy-MM-dd"))
         Dim exe As String = GetType(fParent).Assembly.Location
         Dim start As New ProcessStartInfo("mono", """" & exe & """") With {

@@ -68,6 +68,9 @@ Partial Public Class fParent
         Me.Height = GetSetting("TBF DB Utility", "Parent", "Height", 400)
         Text = myTitle
         Application.DoEvents()
+        ' Under Mono the Resize that the Width raises lets a stale X event take the Width back before
+        ' the Height is set: once the events are done, set the Width again.
+        Me.Width = GetSetting("TBF DB Utility", "Parent", "Width", 500)
 
         Try
 
