@@ -20,6 +20,12 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
+    Public Sub CurrentDiskNamesTheSystemVolumesSerialAndThisMachine()
+        ' A serial of 0 would say the system volume was not read.
+        Assert.Matches("^[1-9A-F][0-9A-F]* in " & Environment.MachineName & "$", New BravoTia.BravoTia().CurrentDisk)
+    End Sub
+
+    <Fact>
     Public Sub UpdateCheckWithNoSiteSaysTheLinkIsMissingAndGoesOn()
         Using New User(User.Click("Continue"))
             Assert.False(TalvaLor.modUpdateCheck.CheckWeb(True, "- | -1.03.19.001- | -Adapt for faster CPU", 30, "TalvaLor", "127.0.0.1:9"))

@@ -72,7 +72,7 @@ Partial Public NotInheritable Class BravoTia
     ''' </summary>
     Private Function GetSerial() As String
         Dim serial, maxLength, flags As Integer
-        GetVolumeInformation(cDrive, Nothing, 0, serial, maxLength, flags, Nothing, 0)
+        GetVolumeInformation(cDrive, Space(256), 256, serial, maxLength, flags, Space(256), 256)
         Return Hex(serial)
     End Function
 
