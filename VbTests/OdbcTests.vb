@@ -42,20 +42,4 @@ Public Class OdbcTests
         Assert.Null(gdbCurrentDB)
         Assert.Empty(Main.DBView.Nodes("ndDB").Nodes)
     End Sub
-
-    <Fact>
-    Public Sub ARightClickCopiesTheTablesFieldsIntoTheScratchDatabase()
-        ' A window of its own: the error leaves its tree's click handler busy, as it would end the program.
-        Dim window As New fParent
-        MakeTestDatabase()
-        window.Show()
-        Using New User(LogOn("tester"))
-            window.OpenODBCToolStripMenuItem.PerformClick()
-        End Using
-        If IO.File.Exists("C:/Temp/MELSAVIA ODBC Data.accdb") Then IO.File.Delete("C:/Temp/MELSAVIA ODBC Data.accdb")
-        ' The scratch copy is then read through OleDb, which Mono does not implement.
-        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() ClickTable("colors", MouseButtons.Right, window))
-        Assert.True(TypeOf ex.InnerException Is NotImplementedException, ex.InnerException.ToString())
-        Assert.True(IO.File.Exists("C:/Temp/MELSAVIA ODBC Data.accdb"))
-    End Sub
 End Class

@@ -33,11 +33,19 @@ Friend Module Screen
             cn.Open()
             Dim sql As New Text.StringBuilder("DROP DATABASE IF EXISTS melsavia_test; CREATE DATABASE melsavia_test; USE melsavia_test;" &
                 "CREATE TABLE items (id INT PRIMARY KEY, name VARCHAR(20)); CREATE TABLE colors (code CHAR(2), label VARCHAR(10));" &
-                "INSERT INTO colors VALUES ('rd', 'red'), ('bl', 'blue'); INSERT INTO items VALUES (1, 'item 1')")
+                "INSERT INTO colors VALUES (@code1, @label1), (@code2, @label2); INSERT INTO items VALUES (@id1, @name1)")
             For i As Integer = 2 To 150
-                sql.Append($", ({i}, 'item {i}')")
+                sql.Append($", (@id{i}, @name{i})")
             Next
             Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sql.ToString(), cn)
+                cmd.Parameters.AddWithValue("@code1", "rd")
+                cmd.Parameters.AddWithValue("@label1", "red")
+                cmd.Parameters.AddWithValue("@code2", "bl")
+                cmd.Parameters.AddWithValue("@label2", "blue")
+                For i As Integer = 1 To 150
+                    cmd.Parameters.AddWithValue($"@id{i}", i)
+                    cmd.Parameters.AddWithValue($"@name{i}", $"item {i}")
+                Next
                 cmd.ExecuteNonQuery()
             End Using
         End Using
