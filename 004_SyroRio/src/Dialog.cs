@@ -210,10 +210,6 @@ namespace SyroRio
             // message throws at the length check.
             return 0;
          }
-         // Delay is in seconds and elapses here, on the calling thread, before the form is
-         // created. A Delay of 3 blocks for 3000 ms.
-         Thread.Sleep(frmMsg.buttonDelay * 1000);
-
          // Must assign variables in the form's class - not this class
          frmMsg.txtMsg = txtMessage.Replace("&&", "&");
          // Doubled ampersands are collapsed to one in both the message and the title.
@@ -397,11 +393,11 @@ namespace SyroRio
                              MessageBoxButtons.OK,
                              MessageBoxIcon.Warning);
          }
-         // On the modal path, a close without a click returns defButton itself (0 to 3), not an
-         // Ans code.
+         // On the modal path, a close without a click maps the default button as the non-modal
+         // path does: default button 1 gives AnsYes (11), anything else AnsNo (12).
          if (frmMsg.iAnswer == 0)
          {
-            frmMsg.iAnswer = frmMsg.defButton;
+            frmMsg.iAnswer = frmMsg.defButton == 1 ? AnsYes : AnsNo;
          }
          return frmMsg.iAnswer;
       }
@@ -530,7 +526,7 @@ namespace SyroRio
                "&Abort _ &Retry _ &Ignore";
          if (MessageBox.Show(txtHelp + newline + newline + "Show in NotePad?", "Help Text", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
          {
-            string sLogFile = "C:\\Temp\\SyroRio DLL Help.txt";
+            string sLogFile = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "SyroRio DLL Help.txt");
             if (System.IO.File.Exists(sLogFile))
             {
                System.IO.File.Delete(sLogFile);

@@ -225,23 +225,24 @@ namespace SyroRio
       /// </summary>
       private void button1_Click(object sender, EventArgs e)
       {
-         if (button1.Text == "&Yes")
+         string sText = Plain(button1);
+         if (sText == "&Yes")
          {
             iAnswer = 11;
          }
-         else if (button1.Text == "&OK")
+         else if (sText == "&OK")
          {
             iAnswer = 14;
          }
-         else if (button1.Text == "&Continue")
+         else if (sText == "&Continue")
          {
             iAnswer = 15;
          }
-         else if (button1.Text == "&Abort")
+         else if (sText == "&Abort")
          {
             iAnswer = 17;
          }
-         else if (button1.Text == "&Retry")
+         else if (sText == "&Retry")
          {
             iAnswer = 16;
          }
@@ -254,11 +255,12 @@ namespace SyroRio
 
       private void button3_Click(object sender, EventArgs e)
       {
-         if (button3.Text == "&Cancel")
+         string sText = Plain(button3);
+         if (sText == "&Cancel")
          {
             iAnswer = 13;
          }
-         else if (button3.Text == "&Ignore")
+         else if (sText == "&Ignore")
          {
             iAnswer = 18;
          }
@@ -271,15 +273,21 @@ namespace SyroRio
 
       private void button2_Click(object sender, EventArgs e)
       {
-         if (button2.Text == "&No")
+         string sText = Plain(button2);
+         if (sText == "&No")
          {
             iAnswer = 12;
          }
-         else if (button2.Text == "&Cancel")
+         else if (sText == "OK")
+         {
+            // The countdown's OK button of a box with no labels
+            iAnswer = 14;
+         }
+         else if (sText == "&Cancel")
          {
             iAnswer = 13;
          }
-         else if (button2.Text == "&Retry")
+         else if (sText == "&Retry")
          {
             iAnswer = 16;
          }
@@ -291,11 +299,30 @@ namespace SyroRio
       }
 
       /// <summary>
+      /// The button's text without the " (n)" that the countdown adds to it.
+      /// </summary>
+      private static string Plain(Button button)
+      {
+         int iPos = button.Text.IndexOf(" (");
+         return iPos < 0 ? button.Text : button.Text.Substring(0, iPos);
+      }
+
+      /// <summary>
       /// Focus is set here rather than in Load because a control can take focus only once the form
       /// is visible.
       /// </summary>
       private void frmMsg_Shown(object sender, EventArgs e)
       {
+         // With a Delay the buttons stay off until timeDelay_Tick turns them on.
+         if (buttonDelay > 0)
+         {
+            button1.Enabled = false;
+            button2.Enabled = false;
+            button3.Enabled = false;
+            timeDelay.Interval = buttonDelay * 1000;
+            timeDelay.Enabled = true;
+            return;
+         }
          // IF set, this will set the default button, then
          //   the focus will be where it is determined to be.
          button1.Enabled = true;
@@ -417,11 +444,11 @@ namespace SyroRio
             {
                if (defButton == 1)
                {
-                  button1.Text = "&" + btn1Label + " (" + autoClose.ToString("#0") + ")";
+                  button1.Text = Plain(button1) + " (" + autoClose.ToString("#0") + ")";
                }
                else
                {
-                  button2.Text = "&" + btn2Label + " (" + autoClose.ToString("#0") + ")";
+                  button2.Text = Plain(button2) + " (" + autoClose.ToString("#0") + ")";
                }
             }
             autoClose -= 1;
