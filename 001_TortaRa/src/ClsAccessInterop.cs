@@ -116,12 +116,11 @@ namespace TortaRa
       string msaccesspath = null;
       RegistryKey oKey = null;
       oKey = Registry.LocalMachine.OpenSubKey(pathToExe, false);
-      if (oKey != null)
+      if (oKey?.GetValue("Path") != null)
       {
         // The App Paths "Path" value is the Access install folder. A folder under "Program Files
         // (x86)" means a 32-bit Office on 64-bit Windows.
         msaccesspath = (string)oKey.GetValue("Path");
-        // If the key exists but has no Path value, msaccesspath is null and IndexOf throws here.
         int pos = msaccesspath.IndexOf("(x86)");
         if (pos == -1)
         {
@@ -137,9 +136,10 @@ namespace TortaRa
       }
       else
       {
-        // With no App Paths entry, the 32-bit default is assumed.
+        // With no App Paths entry, or one with no Path value, the 32-bit default is assumed.
         BitSize = "x-32 Bit (default)";
       }
+      oKey?.Close();
       // The text before "(" in BitSize gives the bitness for the install hint, e.g. "x-64 Bit
       // (set)" gives "x-64 Bit ".
       NoDBengine = "Not MS Access 2003, Access 2007, Access 2010, Access 2013 nor MS Access 2016" + nl + "Please download and install an " + BitSize.Substring(0, BitSize.IndexOf("(")) + "Runtime version" + nl + "of MS Access from the Microsoft Web Site" + nl + "(The Runtime version is a no charge option)" + nl + nl + "Program terminating";
