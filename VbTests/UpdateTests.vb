@@ -7,14 +7,14 @@ Public Class UpdateTests
     ''' Serves JaldeTor.html, TalvaLor.inf (of the version given) and TalvaLor.exe on 127.0.0.1 while
     ''' the check runs, and answers the windows it opens with the steps.
     ''' </summary>
-    Private Shared Function CheckAll(version As String, ParamArray steps() As Action(Of Form)) As JaldeTor.frmUpdate
+    Private Shared Function CheckAll(version As String, program As String, ParamArray steps() As Action(Of Form)) As JaldeTor.frmUpdate
         Dim port As Integer = 18000 + New Random().Next(1000)
         Dim site As String = "127.0.0.1:" & port
         Dim files As New Dictionary(Of String, String) From {
             {"/JaldeTor.html", "21," & site & ",user,drowssap,/,/"},
             {"/TalvaLor.inf", "[Version]" & vbCrLf & "Version=" & version & vbCrLf & "DOR=2026-12-01" & vbCrLf & "FileSize1=1" & vbCrLf &
-                              "FileSize2=Mb" & vbCrLf & "Whatsnew=Faster- | -Smaller" & vbCrLf & "CloseProgramBeforeUpdate=Yes" & vbCrLf},
-            {"/TalvaLor.exe", "new program"}}
+                              "FileSize2=Mb" & vbCrLf & "Whatsnew=Faster- | -Smaller" & vbCrLf & "CloseProgramBeforeUpdate=Yes" & vbCrLf}}
+        If program IsNot Nothing Then files.Add("/TalvaLor.exe", program)
         Dim listener As New HttpListener
         listener.Prefixes.Add("http://" & site & "/")
         listener.Start()
@@ -22,8 +22,12 @@ Public Class UpdateTests
                                      Try
                                          Do
                                              Dim ctx As HttpListenerContext = listener.GetContext()
-                                             Dim body() As Byte = Text.Encoding.ASCII.GetBytes(files(ctx.Request.Url.AbsolutePath))
-                                             ctx.Response.OutputStream.Write(body, 0, body.Length)
+                                             If files.ContainsKey(ctx.Request.Url.AbsolutePath) Then
+                                                 Dim body() As Byte = Text.Encoding.ASCII.GetBytes(files(ctx.Request.Url.AbsolutePath))
+                                                 ctx.Response.OutputStream.Write(body, 0, body.Length)
+                                             Else
+                                                 ctx.Response.StatusCode = 404
+                                             End If
                                              ctx.Response.Close()
                                          Loop
                                      Catch
@@ -47,7 +51,7 @@ Public Class UpdateTests
 
     <Fact>
     Public Sub ANewerVersionShowsTheChangesAndDownloadsIt()
-        Dim upd As JaldeTor.frmUpdate = CheckAll("1.3.20", User.Click("Yes"), Sub(f) DirectCast(f, JaldeTor.frmUpdate).cmdDownload.PerformClick())
+        Dim upd As JaldeTor.frmUpdate = CheckAll("1.3.20", "new program", User.Click("Yes"), Sub(f) DirectCast(f, JaldeTor.frmUpdate).cmdDownload.PerformClick())
         Assert.True(CBool(upd.Tag))
         Assert.StartsWith("A new version is available", User.Messages.Single())
         Assert.Equal("Faster" & vbCrLf & "Smaller", upd.txtUpdateInfo.Text)
@@ -55,8 +59,29 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub ADownloadThatFailsSaysSoAndIsNoUpdate()
+        Dim upd As JaldeTor.frmUpdate = CheckAll("1.3.20", Nothing, User.Click("Yes"), Sub(f) DirectCast(f, JaldeTor.frmUpdate).cmdDownload.PerformClick(), User.Click("OK"))
+        Assert.False(CBool(upd.Tag))
+        Assert.StartsWith("The download of 'TalvaLor.exe' failed", User.Messages(1))
+        Assert.Equal("2", upd.GetStandalone())
+    End Sub
+
+    <Fact>
+    Public Sub EnlargingTheUpdateFormGrowsItsTextByTheSmallerRatio()
+        Dim upd As New JaldeTor.frmUpdate
+        upd.SetWebAddr("127.0.0.1/")
+        upd.Show()
+        Dim points As Single = upd.lblStatus.Font.SizeInPoints
+        Dim before As Drawing.Size = upd.Size
+        upd.Size = New Drawing.Size(before.Width * 3 \ 2, before.Height * 6 \ 5)
+        GetType(Form).GetMethod("OnResizeEnd", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(upd, {EventArgs.Empty})
+        Assert.Equal(points * Math.Min((before.Width * 3 \ 2) / before.Width, (before.Height * 6 \ 5) / before.Height), upd.lblStatus.Font.SizeInPoints, 1)
+        upd.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub TheSameVersionHasNoUpdates()
-        Dim upd As JaldeTor.frmUpdate = CheckAll("1.3.19", User.Click("OK"))
+        Dim upd As JaldeTor.frmUpdate = CheckAll("1.3.19", "new program", User.Click("OK"))
         Assert.False(CBool(upd.Tag))
         Assert.Equal("There are no updates available", User.Messages.Single())
     End Sub

@@ -227,6 +227,9 @@ Public Class frmUpdate
           MyWebClient.DownloadFile("http://" & FTPaddr & FTPdir, Strings.Left(FilePathName, InStrRev(FilePathName, "\")) & FTPdir)
         Catch ex2 As Exception
           Console.WriteLine(ex2.Message)
+          msgBox.Box("'" & FTPdir & "' could not be downloaded" & vbNewLine & _
+          "The check for updates was not completed", MsgTitle, msgBox.BtnContinue, msgBox.IdInformation)
+          bReport = False
           GoTo NotEqual
         End Try
       End Try
@@ -557,7 +560,8 @@ NewEnd:
     ' Calculate the download progress in percentages'
     Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
     Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
-    Dim percentage As Double = bytesIn / totalBytes * 100
+    ' A server that sends no length gives -1 bytes to receive; the bar then stays at 0
+    Dim percentage As Double = If(totalBytes > 0, bytesIn / totalBytes * 100, 0)
 
     ' Update the progress bar'
     progressBar.Value = Integer.Parse(Math.Truncate(percentage).ToString())
@@ -575,6 +579,16 @@ NewEnd:
     ' Handle anything after the 
     ' download complete
     '
+    If e.Cancelled Or e.Error IsNot Nothing Then
+      ' stopper "2": this program failed to update
+      progressBar.Visible = False
+      msgBox.Box("The download of '" & DwnLoadFile.Text & "' failed" & vbNewLine & If(e.Error Is Nothing, "", e.Error.Message), MsgTitle, msgBox.BtnOK, msgBox.IdExclamation)
+      bReport = False
+      XfrSuccess = False
+      Stopper = 2
+      Me.Close()
+      Exit Sub
+    End If
     lblStatus.Text = "Download completed"
     progressBar.Visible = False
     Application.DoEvents()

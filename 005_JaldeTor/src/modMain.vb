@@ -34,28 +34,29 @@ Module modMain
                 ResizeControlStore(ctl, abc)
             Else
                 ctl.Scale(abc)
-                ' Font size grows by both ratios, e.g. 1.5 wide and 1.2 high gives 1.8 times the
-                ' points.
-                ctl.Font = New Font(ctl.Font.FontFamily, ctl.Font.SizeInPoints() * f_WidthRatio * f_HeightRatio)
+                ' Font size grows by the smaller ratio, e.g. 1.5 wide and 1.2 high gives 1.2 times
+                ' the points, so the text still fits both ways.
+                ctl.Font = New Font(ctl.Font.FontFamily, ctl.Font.SizeInPoints() * Math.Min(f_WidthRatio, f_HeightRatio))
             End If
         Next
 
-        objForm.Font = New Font(objForm.Font.FontFamily, objForm.Font.SizeInPoints() * f_WidthRatio * f_HeightRatio)
+        objForm.Font = New Font(objForm.Font.FontFamily, objForm.Font.SizeInPoints() * Math.Min(f_WidthRatio, f_HeightRatio))
 
 
     End Sub
 
     ''' <summary>
-    ''' Only leaf controls are scaled; containers just pass the factor down.
+    ''' A container's own place and size are scaled, then the factor is passed down to its controls.
     ''' </summary>
     Private Sub ResizeControlStore(ctl As Control, s_scale As SizeF)
         If ctl.HasChildren Then
+            ctl.SetBounds(CInt(ctl.Left * s_scale.Width), CInt(ctl.Top * s_scale.Height), CInt(ctl.Width * s_scale.Width), CInt(ctl.Height * s_scale.Height))
             For Each cctl As Control In ctl.Controls
                 ResizeControlStore(cctl, s_scale)
             Next
         Else
             ctl.Scale(s_scale)
-            ctl.Font = New Font(ctl.Font.FontFamily, ctl.Font.SizeInPoints() * f_WidthRatio * f_HeightRatio)
+            ctl.Font = New Font(ctl.Font.FontFamily, ctl.Font.SizeInPoints() * Math.Min(f_WidthRatio, f_HeightRatio))
         End If
     End Sub
 End Module
