@@ -29,6 +29,9 @@ Public Class OdbcTests
         LoadRegistrySettings()
         Assert.Equal("MariaDB Unicode", gsODBCDriver)
         Assert.Equal("(None)", gsODBCDatasource)
+        ' The password is kept, but not as plain text.
+        Assert.Equal("tester", gsODBCPassword)
+        Assert.NotEqual("tester", GetSetting(APP_CATEGORY, APPNAME, "ODBCPassword", ""))
     End Sub
 
     <Fact>

@@ -20,6 +20,25 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub APickedSqlServerDatabaseIsReachedThroughThePortBox()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim accepted As Task(Of Net.Sockets.TcpClient) = listener.AcceptTcpClientAsync()
+        accepted.ContinueWith(Sub(t) t.Result.Close())
+        Dim dialog As New fSQLSVR
+        dialog.Show()
+        dialog.server.Text = "127.0.0.1"
+        dialog.txtPort.Text = CType(listener.LocalEndpoint, Net.IPEndPoint).Port.ToString()
+        dialog.databaseList.Items.Add("shop")
+        Using New User(User.Click("OK"))
+            dialog.databaseList.SelectedIndex = 0
+        End Using
+        listener.Stop()
+        Assert.Equal(TaskStatus.RanToCompletion, accepted.Status)
+        dialog.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub SqlAzureConnectWithNoServerSaysTheListFailed()
         Main.Show()
         Using New User(Sub(f)

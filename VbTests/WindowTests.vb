@@ -65,5 +65,13 @@ Public Class WindowTests
                 first.Kill()
             End Try
         End Using
+
+        ' No to "start another copy?" leaves the running copy as it is.
+        Dim app As Object = Activator.CreateInstance(GetType(fParent).Assembly.GetType("TalvaLor.My.MyApplication"), True)
+        Using New User(User.Click("No"))
+            app.GetType().GetMethod("MyApplication_StartupNextInstance", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
+                Invoke(app, {app, New ApplicationServices.StartupNextInstanceEventArgs(New ObjectModel.ReadOnlyCollection(Of String)({}), False)})
+        End Using
+        Assert.StartsWith("MELSAVIA DB Utility is already running", User.Messages.Single())
     End Sub
 End Class

@@ -68,6 +68,9 @@ Start:
                 NewStyle = False
                 Exit Function
             End If
+            ' Any other extension, such as MDE, takes the provider that opened it.
+            SetProvider = ThisProvider
+            Exit Function
         End If
 
         'unless we find otherwise, there has been a corruption in thes database, Jet 4 says it is not a database that 

@@ -69,6 +69,7 @@ Public Class fData
             e.Graphics.DrawString(CDbl(e.RowIndex.ToString(System.Globalization.CultureInfo.CurrentUICulture)) + 1, dtaGrid.DefaultCellStyle.Font, myBrush, myRulesRectangle, sf)
 
         End Using
+        sf.Dispose()
 
         ' Header width of 60 covers the rectangle's right edge at 55.
         dtaGrid.RowHeadersWidth = 60 ' set with so we can see the entire number

@@ -53,7 +53,7 @@ Partial Public Class fMySQL
                 fParent.paStatusLabel.Text = "Select a database from the drop list"
                 System.Windows.Forms.Application.DoEvents()
             End If
-        Catch myerror As MySqlException
+        Catch myerror As Exception
             fParent.paStatusLabel.Text = ""
             System.Windows.Forms.Application.DoEvents()
             MessageBox.Show("Error connecting to the server '" & server.Text & "'" & vbCrLf & vbCrLf & myerror.Message)
@@ -100,7 +100,12 @@ Partial Public Class fMySQL
                 MessageBox.Show("No database was selected" & vbCrLf & ex.Message)
                 Exit Sub
             Else
-                cnMySQL.ChangeDatabase(DBNameTemp)
+                Try
+                    cnMySQL.ChangeDatabase(DBNameTemp)
+                Catch myerror As MySqlException
+                    MessageBox.Show("Failed to open database '" & DBNameTemp & "': " & myerror.Message)
+                    Exit Sub
+                End Try
             End If
 
         End Try
@@ -200,7 +205,7 @@ Partial Public Class fMySQL
     ''' Empty stays empty so a blank password loads back blank. CurrentUser scope means only the
     ''' same Windows account can unprotect the stored value.
     ''' </summary>
-    Private Shared Function ProtectPassword(ByVal plain As String) As String
+    Friend Shared Function ProtectPassword(ByVal plain As String) As String
         If Len(plain) = 0 Then Return ""
         Dim bytes As Byte() = System.Text.Encoding.UTF8.GetBytes(plain)
         Return Convert.ToBase64String(ProtectedData.Protect(bytes, Nothing, DataProtectionScope.CurrentUser))
@@ -210,7 +215,7 @@ Partial Public Class fMySQL
     ''' Invalid Base64 or a failed DPAPI unprotect falls through to the reversed-string format. The
     ''' default "DROWSSAP_RUOY" is not valid Base64, so it always takes this path.
     ''' </summary>
-    Private Shared Function UnprotectPassword(ByVal stored As String) As String
+    Friend Shared Function UnprotectPassword(ByVal stored As String) As String
         If Len(stored) = 0 Then Return ""
         Try
             Dim bytes As Byte() = ProtectedData.Unprotect(Convert.FromBase64String(stored), Nothing, DataProtectionScope.CurrentUser)

@@ -56,6 +56,7 @@ Partial Public Class fParent
             If si.nMax > 0 Then
                 ' nMax is the content width; the margin leaves room for scroll bars.
                 DBView.Width = si.nMax + (2 * SystemInformation.VerticalScrollBarWidth) + 5
+                rValue = True
             End If
         End If
         If DBView.Width < 100 Then

@@ -72,11 +72,11 @@ Partial Public Class fParent
                     iColTotal = dTbleSchema.Columns.Count
                     ReDim sColumnArray(iColTotal)
                     ' iCol is reused here as the ordinal being looked for. Each pass rescans every
-                    ' row and adds the one whose ordinal equals iCol. For example, rows with
-                    ' ordinals 2, 3, 1 are added as 1, 2, 3, which takes up to N*N row reads for N
-                    ' rows.
+                    ' row and adds those whose ordinal equals iCol, then looks for the next one. For
+                    ' example, rows with ordinals 2, 4, 1 are added as 1, 2, 4, and a table of the
+                    ' same name in two schemas lists both ordinal 1 rows, then both ordinal 2 rows.
                     iCol = 1
-                    Do While iCol <= dTbleSchema.Rows.Count ' count table rows
+                    Do While fNew.SchemaTableList.Items.Count < dTbleSchema.Rows.Count ' until every table row is listed
                         For Each oRow In dTbleSchema.Rows 'every row in table
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
@@ -86,10 +86,9 @@ Partial Public Class fParent
                             If iCol = sColumnArray(iColDatatypeIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
-                                iCol = iCol + 1
-                                Exit For
                             End If
                         Next
+                        iCol = iCol + 1
                     Loop
                 Catch ex As Exception
                     ' The caller set the wait cursor, so it is reset before the message box
@@ -140,7 +139,7 @@ Partial Public Class fParent
                     iColTotal = dTbleSchema.Columns.Count
                     ReDim sColumnArray(iColTotal)
                     iCol = 1
-                    Do While iCol <= dTbleSchema.Rows.Count ' count table rows
+                    Do While fNew.SchemaTableList.Items.Count < dTbleSchema.Rows.Count ' until every table row is listed
                         For Each oRow In dTbleSchema.Rows 'every row in table
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
@@ -148,10 +147,9 @@ Partial Public Class fParent
                             If iCol = sColumnArray(iColDatatypeIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
-                                iCol = iCol + 1
-                                Exit For
                             End If
                         Next
+                        iCol = iCol + 1
                     Loop
                 Catch ex As Exception
                     Me.Cursor = Cursors.Default
@@ -195,7 +193,7 @@ Partial Public Class fParent
                     iColTotal = dTbleSchema.Columns.Count
                     ReDim sColumnArray(iColTotal)
                     iCol = 1
-                    Do While iCol <= dTbleSchema.Rows.Count ' count table rows
+                    Do While fNew.SchemaTableList.Items.Count < dTbleSchema.Rows.Count ' until every table row is listed
                         For Each oRow In dTbleSchema.Rows 'every row in table
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
@@ -203,10 +201,9 @@ Partial Public Class fParent
                             If iCol = sColumnArray(iColDatatypeIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
-                                iCol = iCol + 1
-                                Exit For
                             End If
                         Next
+                        iCol = iCol + 1
                     Loop
                 Catch ex As Exception
                     Me.Cursor = Cursors.Default
@@ -249,7 +246,7 @@ Partial Public Class fParent
                     iColTotal = dTbleSchema.Columns.Count
                     ReDim sColumnArray(iColTotal)
                     iCol = 1
-                    Do While iCol <= dTbleSchema.Rows.Count ' count table rows
+                    Do While fNew.SchemaTableList.Items.Count < dTbleSchema.Rows.Count ' until every table row is listed
                         For Each oRow In dTbleSchema.Rows 'every row in table
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
@@ -257,10 +254,9 @@ Partial Public Class fParent
                             If iCol = sColumnArray(iColDatatypeIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
-                                iCol = iCol + 1
-                                Exit For
                             End If
                         Next
+                        iCol = iCol + 1
                     Loop
                 Catch ex As Exception
                     Me.Cursor = Cursors.Default
@@ -290,6 +286,7 @@ Partial Public Class fParent
                     Else
                         ' Any other owner prefix stops here, so no schema window is shown.
                         msgBox.Box("I cannot process table names with a '" & Strings.Left(TableName, InStr(TableName, ".") - 1) & "' prefix" & vbCr & vbLf & "'" & TableName & "' ignored", "ODBC", msgBox.BtnOK, msgBox.IdInformation)
+                        fNew.Close()
                         Exit Sub
                     End If
                 End If
@@ -449,7 +446,7 @@ Partial Public Class fParent
                     iColTotal = dTbleSchema.Columns.Count
                     ReDim sColumnArray(iColTotal)
                     iCol = 1
-                    Do While iCol <= dTbleSchema.Rows.Count ' count table rows
+                    Do While fNew.SchemaTableList.Items.Count < dTbleSchema.Rows.Count ' until every table row is listed
                         For Each oRow In dTbleSchema.Rows 'every row in table
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
@@ -457,10 +454,9 @@ Partial Public Class fParent
                             If iCol = sColumnArray(iColDatatypeIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
-                                iCol = iCol + 1
-                                Exit For
                             End If
                         Next
+                        iCol = iCol + 1
                     Loop
                 Catch ex As Exception
                     Me.Cursor = Cursors.Default

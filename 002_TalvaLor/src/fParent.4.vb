@@ -112,6 +112,7 @@ Partial Public Class fParent
 						Case Else
 							msgBox.Box("I cannot process table names with a '" & Strings.Left(TableName, InStr(TableName, ".") - 1) & "' prefix" & vbCrLf &
 								"'" & TableName & "' ignored", "ODBC", msgBox.BtnOK, msgBox.IdInformation)
+							fDta.Close()
 							Exit Sub
 					End Select
 				End If
@@ -163,6 +164,8 @@ Partial Public Class fParent
 								connP.Close()
 								If S Then
 									msgBox.Box("I have already processed table '" & TableName & "'", "ODBC", msgBox.BtnOK, msgBox.IdInformation)
+									tdf.Close()
+									fDta.Close()
 									Exit Sub
 								End If
 								GoTo LoadTable

@@ -141,6 +141,7 @@ Partial Public Class fParent
                     xlApp.Quit()
                 Catch
                 End Try
+                xlApp = Nothing
                 With paStatusLabel
                     .Text = "Export Database Shema terminated"
                     Application.DoEvents()

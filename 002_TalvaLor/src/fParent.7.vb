@@ -152,6 +152,7 @@ Partial Public Class fParent
                                 Format(ChldForm.dtaGrid.RowCount, "###,###,##0") & " records" & vbNewLine & _
                                 "Enter the number of the first record to export" & vbNewLine & _
                                 "Press ESCAPE to start at record 1", "Limited Data", "1")
+                        If TopN = "" Then TopN = "1"
                         If IsNumeric(TopN) Then
                             RowFirst = CInt(TopN)
                             If RowFirst < 1 Then
@@ -161,8 +162,10 @@ Partial Public Class fParent
                                 Exit While
                             Else
                                 ' RowCount becomes the last record number, not a count: 50 records
-                                ' from record 11 gives records 11 to 60.
+                                ' from record 11 gives records 11 to 60, and no more than the table
+                                ' holds.
                                 RowCount = RowCount + (RowFirst - 1)
+                                If RowCount > ChldForm.dtaGrid.RowCount Then RowCount = ChldForm.dtaGrid.RowCount
                             End If
                         Else
                             Exit While
@@ -219,6 +222,7 @@ Partial Public Class fParent
                     xlApp.Quit()
                 Catch
                 End Try
+                xlApp = Nothing
                 paStatusLabel.Text = "Export Database Data terminated"
                 Application.DoEvents()
                 Busy = False

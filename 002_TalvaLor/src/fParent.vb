@@ -280,6 +280,8 @@ RED2o:
         If Len(dbPath) = 0 Then
             dbPath = System.Environment.GetFolderPath(SpecialFolder.Personal)
         End If
+        ' The last database's file name gives its folder.
+        If System.IO.File.Exists(dbPath) Then dbPath = System.IO.Path.GetDirectoryName(dbPath)
         If Strings.Right(dbPath, 1) <> "\" Then dbPath = dbPath & "\"
         If Strings.Left(UCase(dbPath), 6) = "FILE:\" Then
             dbPath = Strings.Right(dbPath, Len(dbPath) - 6)
@@ -293,7 +295,7 @@ RED2o:
             .InitialDirectory = dbPath
             .DefaultExt = "accdb"                            ' Default file extension - this does not affect the file filters
             .Filter = "MS Access (*.accdb)|*.accdb|All files (*.*)|*.*"       ' File filters
-            .ShowDialog()                                   ' Show the dialog box
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub ' Show the dialog box; Cancel opens nothing
             ' Leaves without opening anything when no file name was chosen.
             If Len(.FileName) = 0 Then Exit Sub
             dbPath = .FileName

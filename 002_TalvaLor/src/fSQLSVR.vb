@@ -32,7 +32,7 @@ Partial Public Class fSQLSVR
             End If
 
             'Windows Authentication with the ServerInstance default property is a remote connection, remote server name / ServerInstance; Integrated Security=SSPI
-            Dim smoServer As New Microsoft.SqlServer.Management.Smo.Server(server.Text)
+            Dim smoServer As New Microsoft.SqlServer.Management.Smo.Server(ServerAndPort())
 
             Console.Write("SQL Server version ")
             ' SMO opens the connection lazily, so reading Information here is what actually
@@ -67,7 +67,7 @@ Partial Public Class fSQLSVR
                 fParent.paStatusLabel.Text = "Connecting to an instance of SQL Server using SQL Server Authentication - Please wait"
                 Application.DoEvents()
                 ' Server has to be declared to become objects
-                Dim smoServer As New Microsoft.SqlServer.Management.Smo.Server(server.Text)
+                Dim smoServer As New Microsoft.SqlServer.Management.Smo.Server(ServerAndPort())
                 ' Switches to SQL Server sign-in. This must be set before the first property read,
                 ' because that read opens the connection with whatever settings are current.
                 smoServer.ConnectionContext.LoginSecure = False
@@ -103,7 +103,7 @@ Partial Public Class fSQLSVR
                     Dim srvConnection As New ServerConnection
                     ' The server box is treated as an instance name on the local machine. For
                     ' example, "SQLEXPRESS" becomes ".\SQLEXPRESS".
-                    srvConnection.ServerInstance = ".\" & server.Text
+                    srvConnection.ServerInstance = ".\" & ServerAndPort()
                     srvConnection.LoginSecure = False
                     srvConnection.Login = userid.Text
                     srvConnection.Password = password.Text
@@ -134,7 +134,7 @@ Partial Public Class fSQLSVR
 
 
                         'Using a remote connection, remote server name / ServerInstance
-                        Dim srvConnection As New ServerConnection(server.Text)
+                        Dim srvConnection As New ServerConnection(ServerAndPort())
 
                         srvConnection.LoginSecure = False
                         srvConnection.Login = userid.Text
@@ -262,7 +262,7 @@ Partial Public Class fSQLSVR
     ''' tables.
     ''' </summary>
     Private Sub databaseList_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim csb As New SqlClient.SqlConnectionStringBuilder With {.DataSource = server.Text, .InitialCatalog = databaseList.Text,
+        Dim csb As New SqlClient.SqlConnectionStringBuilder With {.DataSource = ServerAndPort(), .InitialCatalog = databaseList.Text,
                                                                  .UserID = userid.Text, .Password = password.Text}
         Try
             If Not (cnSQLSvr Is Nothing) Then
@@ -288,4 +288,13 @@ Partial Public Class fSQLSVR
             msgBox.Box(ex.Message, "Bad Connection", msgBox.BtnOK, msgBox.IdExclamation)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The server box with the port box, as "server,port". No port, or the default 1433, leaves the
+    ''' name as it is, so that a named instance is still found by its name.
+    ''' </summary>
+    Private Function ServerAndPort() As String
+        If txtPort.Text = "" Or txtPort.Text = "1433" Then Return server.Text
+        Return server.Text & "," & txtPort.Text
+    End Function
 End Class

@@ -143,9 +143,9 @@ Module modUpdateCheck
         End If
         UpdateCheck.SetLocalProg(System.Reflection.Assembly.GetExecutingAssembly().Location)
         i = 0
-        While If(Environ("ApplicationData"), "") <> ""
+        If If(Environ("ApplicationData"), "") <> "" Then
             Console.WriteLine(Format(i, "00") & " - " & Environ("ApplicationData"))
-        End While
+        End If
         UpdateCheck.SetLocalINI(myUpdateInfo)
         If Not Directory.Exists(myUpdateInfo) Then
             MkDir(myUpdateInfo)

@@ -233,7 +233,7 @@ Module modVisData
         gsODBCDatasource = GetRegistryString("ODBCDatasource", "")
         gsODBCDatabase = GetRegistryString("ODBCDatabase", "")
         gsODBCUserName = GetRegistryString("ODBCUserName", "")
-        gsODBCPassword = GetRegistryString("ODBCPassword", "")
+        gsODBCPassword = fMySQL.UnprotectPassword(GetRegistryString("ODBCPassword", ""))
         gsODBCDriver = GetRegistryString("ODBCDriver", "")
         gsODBCServer = GetRegistryString("ODBCServer", "")
 
@@ -257,7 +257,7 @@ Module modVisData
         SaveSetting(modVisData.APP_CATEGORY, APPNAME, "ODBCDatasource", gsODBCDatasource)
         SaveSetting(modVisData.APP_CATEGORY, APPNAME, "ODBCDatabase", gsODBCDatabase)
         SaveSetting(modVisData.APP_CATEGORY, APPNAME, "ODBCUserName", gsODBCUserName)
-        SaveSetting(modVisData.APP_CATEGORY, APPNAME, "ODBCPassword", gsODBCPassword)
+        SaveSetting(modVisData.APP_CATEGORY, APPNAME, "ODBCPassword", fMySQL.ProtectPassword(gsODBCPassword))
         SaveSetting(modVisData.APP_CATEGORY, APPNAME, "ODBCDriver", gsODBCDriver)
         SaveSetting(modVisData.APP_CATEGORY, APPNAME, "ODBCServer", gsODBCServer)
         SaveSetting(modVisData.APP_CATEGORY, APPNAME, "QueryTimeout", glQueryTimeout)

@@ -87,8 +87,6 @@ Namespace My
             Dim prefix As String = "/input="
             Dim inputName As String = ""
             If modMain.msgBox.AnsNo = modMain.msgBox.Box("MELSAVIA DB Utility is already running" & vbCrLf & "Start another copy?", "Duplicate Run", modMain.msgBox.BtnYes + modMain.msgBox.BtnNo, modMain.msgBox.IdQuestion) Then
-                End
-            Else
                 Return
             End If
             For Each arg As String In e.CommandLine
