@@ -113,20 +113,15 @@ Public Class MySqlTests
         dialog.Show()
         dialog.server.Text = "localhost"
         dialog.userid.Text = "tester"
-        dialog.password.Text = "wrong"
-        Using New User(User.Click("OK"))
-            dialog.connectBtn.PerformClick()
-        End Using
-        Assert.Single(User.Messages)
-        Assert.True(dialog.connectBtn.Visible)
-
-        dialog.password.Text = "tester"
-        dialog.txtPort.Text = "abc"
-        Using New User(User.Click("OK"))
-            dialog.connectBtn.PerformClick()
-        End Using
-        Assert.Single(User.Messages)
-        Assert.True(dialog.connectBtn.Visible)
+        For Each wrong As String() In {New String() {"wrong", "3306"}, New String() {"tester", "abc"}}
+            dialog.password.Text = wrong(0)
+            dialog.txtPort.Text = wrong(1)
+            Using New User(User.Click("OK"))
+                dialog.connectBtn.PerformClick()
+            End Using
+            Assert.Single(User.Messages)
+            Assert.True(dialog.connectBtn.Visible)
+        Next
         dialog.Dispose()
     End Sub
 
