@@ -12,14 +12,21 @@ Public Class MySqlTests
         dialog.connectBtn.PerformClick()
     End Sub
 
-    <Fact>
-    Public Sub OpenMySqlListsTablesShowsRowsAndColumnsAndPrintExportsThem()
+    ''' <summary>
+    ''' File > Open MySQL on the test database, with exports going to the temp folder.
+    ''' </summary>
+    Friend Shared Sub OpenTestDatabase()
         MakeTestDatabase()
         modMain.AppData = IO.Path.GetTempPath()
         Main.Show()
         Using New User(AddressOf LogOn)
             Main.OpenMySQLToolStripMenuItem.PerformClick()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenMySqlListsTablesShowsRowsAndColumnsAndPrintExportsThem()
+        OpenTestDatabase()
         Assert.Equal({"colors", "items"}, Main.DBView.Nodes("ndDB").Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).OrderBy(Function(t) t))
         Assert.Equal("localhost", GetSetting("MELSAVIA DB Utility", "MySQL", "Server", ""))
         Assert.True(Main.Enabled)
@@ -78,12 +85,7 @@ Public Class MySqlTests
 
     <Fact>
     Public Sub AnExportStoppedByAClosedWindowLeavesTheNextOneWorking()
-        MakeTestDatabase()
-        modMain.AppData = IO.Path.GetTempPath()
-        Main.Show()
-        Using New User(AddressOf LogOn)
-            Main.OpenMySQLToolStripMenuItem.PerformClick()
-        End Using
+        OpenTestDatabase()
         Main.AllToolStripMenuItem.PerformClick()
         ClickTable("items", MouseButtons.Left)
         ClickTable("colors", MouseButtons.Left)

@@ -4,11 +4,7 @@ Public Class WindowTests
 
     <Fact>
     Public Sub TheWindowLayoutIsKeptWhenAChildCloses()
-        MakeTestDatabase()
-        Main.Show()
-        Using New User(AddressOf MySqlTests.LogOn)
-            Main.OpenMySQLToolStripMenuItem.PerformClick()
-        End Using
+        MySqlTests.OpenTestDatabase()
         ClickTable("items", MouseButtons.Left)
         ClickTable("colors", MouseButtons.Left)
         ClickTable("colors", MouseButtons.Right)
