@@ -302,127 +302,127 @@ Public Class frmUpdate
     iOldCnt = 1
     iNewCnt = 1
 
-    iNewPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
-    If iNewPnt = 0 Then
-      iNewPnt = Len(OldVersion) + 1
+    iOldPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
+    If iOldPnt = 0 Then
+      iOldPnt = Len(OldVersion) + 1
     End If
-    If iNewPnt > iOldCnt Then
-      iNewNum = CInt(Mid(OldVersion, iOldCnt, iNewPnt - iOldCnt))
+    If iOldPnt > iOldCnt Then
+      iOldNum = CInt(Mid(OldVersion, iOldCnt, iOldPnt - iOldCnt))
     Else
-      iNewNum = 0
+      iOldNum = 0
       iOldCnt = iOldCnt - 1
     End If
 
-    iOldPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
-    If iOldPnt = 0 Then
-      iOldPnt = Len(NewVersion) + 1
+    iNewPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
+    If iNewPnt = 0 Then
+      iNewPnt = Len(NewVersion) + 1
     End If
-    If iOldPnt > iNewCnt Then
-      iOldNum = CInt(Mid(NewVersion, iNewCnt, iOldPnt - iNewCnt))
+    If iNewPnt > iNewCnt Then
+      iNewNum = CInt(Mid(NewVersion, iNewCnt, iNewPnt - iNewCnt))
     Else
-      iOldNum = 0
+      iNewNum = 0
       iNewCnt = iNewCnt - 1
     End If
 
-    If iNewNum < iOldNum Then
+    If iOldNum < iNewNum Then
       GoTo BeginUpdate
     End If
-    If iNewNum > iOldNum Then
+    If iOldNum > iNewNum Then
       GoTo NotEqual
     End If
 
-    iOldCnt = iNewPnt + 1
-    iNewCnt = iOldPnt + 1
+    iOldCnt = iOldPnt + 1
+    iNewCnt = iNewPnt + 1
 
-    iNewPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
-    If iNewPnt = 0 Then
-      iNewPnt = Len(OldVersion) + 1
+    iOldPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
+    If iOldPnt = 0 Then
+      iOldPnt = Len(OldVersion) + 1
     End If
-    If iNewPnt > iOldCnt Then
-      iNewNum = CInt(Mid(OldVersion, iOldCnt, iNewPnt - iOldCnt))
+    If iOldPnt > iOldCnt Then
+      iOldNum = CInt(Mid(OldVersion, iOldCnt, iOldPnt - iOldCnt))
     Else
-      iNewNum = 0
+      iOldNum = 0
       iOldCnt = iOldCnt - 1
     End If
 
-    iOldPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
-    If iOldPnt = 0 Then
-      iOldPnt = Len(NewVersion) + 1
+    iNewPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
+    If iNewPnt = 0 Then
+      iNewPnt = Len(NewVersion) + 1
     End If
-    If iOldPnt > iNewCnt Then
-      iOldNum = CInt(Mid(NewVersion, iNewCnt, iOldPnt - iNewCnt))
+    If iNewPnt > iNewCnt Then
+      iNewNum = CInt(Mid(NewVersion, iNewCnt, iNewPnt - iNewCnt))
     Else
-      iOldNum = 0
+      iNewNum = 0
       iNewCnt = iNewCnt - 1
     End If
 
-    If iNewNum < iOldNum Then
+    If iOldNum < iNewNum Then
       GoTo BeginUpdate
     End If
-    If iNewNum > iOldNum Then
+    If iOldNum > iNewNum Then
       GoTo NotEqual
     End If
 
-    iOldCnt = iNewPnt + 1
-    iNewCnt = iOldPnt + 1
+    iOldCnt = iOldPnt + 1
+    iNewCnt = iNewPnt + 1
 
-    iNewPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
-    If iNewPnt = 0 Then
-      iNewPnt = Len(OldVersion) + 1
+    iOldPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
+    If iOldPnt = 0 Then
+      iOldPnt = Len(OldVersion) + 1
     End If
-    If iNewPnt > iOldCnt Then
-      iNewNum = CInt(Mid(OldVersion, iOldCnt, iNewPnt - iOldCnt))
+    If iOldPnt > iOldCnt Then
+      iOldNum = CInt(Mid(OldVersion, iOldCnt, iOldPnt - iOldCnt))
     Else
-      iNewNum = 0
+      iOldNum = 0
       iOldCnt = iOldCnt - 1
     End If
 
-    iOldPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
-    If iOldPnt = 0 Then
-      iOldPnt = Len(NewVersion) + 1
+    iNewPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
+    If iNewPnt = 0 Then
+      iNewPnt = Len(NewVersion) + 1
     End If
-    If iOldPnt > iNewCnt Then
-      iOldNum = CInt(Mid(NewVersion, iNewCnt, iOldPnt - iNewCnt))
+    If iNewPnt > iNewCnt Then
+      iNewNum = CInt(Mid(NewVersion, iNewCnt, iNewPnt - iNewCnt))
     Else
-      iOldNum = 0
+      iNewNum = 0
       iNewCnt = iNewCnt - 1
     End If
 
-    If iNewNum < iOldNum Then
+    If iOldNum < iNewNum Then
       GoTo BeginUpdate
     End If
-    If iNewNum > iOldNum Then
+    If iOldNum > iNewNum Then
       GoTo NotEqual
     End If
 
     If bCheck4 Then
-      iOldCnt = iNewPnt + 1
-      iNewCnt = iOldPnt + 1
+      iOldCnt = iOldPnt + 1
+      iNewCnt = iNewPnt + 1
 
-      iNewPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
-      If iNewPnt = 0 Then
-        iNewPnt = Len(OldVersion) + 1
+      iOldPnt = InStr(iOldCnt, OldVersion, ".", vbBinaryCompare)
+      If iOldPnt = 0 Then
+        iOldPnt = Len(OldVersion) + 1
       End If
-      If iNewPnt > iOldCnt Then
-        iNewNum = CInt(Mid(OldVersion, iOldCnt, iNewPnt - iOldCnt))
+      If iOldPnt > iOldCnt Then
+        iOldNum = CInt(Mid(OldVersion, iOldCnt, iOldPnt - iOldCnt))
       Else
-        iNewNum = 0
+        iOldNum = 0
         iOldCnt = iOldCnt - 1
       End If
 
-      iOldPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
-      If iOldPnt = 0 Then
-        iOldPnt = Len(NewVersion) + 1
+      iNewPnt = InStr(iNewCnt, NewVersion, ".", vbBinaryCompare)
+      If iNewPnt = 0 Then
+        iNewPnt = Len(NewVersion) + 1
       End If
-      If iOldPnt > iNewCnt Then
-        iOldNum = CInt(Mid(NewVersion, iNewCnt, iOldPnt - iNewCnt))
+      If iNewPnt > iNewCnt Then
+        iNewNum = CInt(Mid(NewVersion, iNewCnt, iNewPnt - iNewCnt))
       Else
-        iOldNum = 0
+        iNewNum = 0
         iNewCnt = iNewCnt - 1
       End If
     End If
 
-    If iNewNum < iOldNum Then GoTo BeginUpdate
+    If iOldNum < iNewNum Then GoTo BeginUpdate
 
 NotEqual:
     cmdDownload.Enabled = False
@@ -558,13 +558,13 @@ NewEnd:
   ' The event that will fire whenever the ProgressChanged event is raised'
   Private Sub client_ProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
     ' Calculate the download progress in percentages'
-    Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
-    Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
+    Dim bytesIn As Double = e.BytesReceived
+    Dim totalBytes As Double = e.TotalBytesToReceive
     ' A server that sends no length gives -1 bytes to receive; the bar then stays at 0
     Dim percentage As Double = If(totalBytes > 0, bytesIn / totalBytes * 100, 0)
 
     ' Update the progress bar'
-    progressBar.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+    progressBar.Value = CInt(Math.Truncate(percentage))
     lblHowLong.Text = Format(Now, "HH:mm:ss")
     If percentage >= 99.99 Then
       lblStatus.Text = "Download completed"

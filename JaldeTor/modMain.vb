@@ -26,14 +26,14 @@ Module modMain
         End If
         ' Turns off automatic scaling so the font changes below do not rescale controls again.
         objForm.AutoScaleMode = AutoScaleMode.None
-        Dim abc As New SizeF(f_WidthRatio, f_HeightRatio)
+        Dim scaleFactor As New SizeF(f_WidthRatio, f_HeightRatio)
         objForm.Width = lstWidth
         objForm.Height = lstHeight
         For Each ctl As Control In objForm.Controls
             If ctl.HasChildren Then
-                ResizeControlStore(ctl, abc)
+                ResizeControlStore(ctl, scaleFactor)
             Else
-                ctl.Scale(abc)
+                ctl.Scale(scaleFactor)
                 ' Font size grows by the smaller ratio, e.g. 1.5 wide and 1.2 high gives 1.2 times
                 ' the points, so the text still fits both ways.
                 ctl.Font = New Font(ctl.Font.FontFamily, ctl.Font.SizeInPoints() * Math.Min(f_WidthRatio, f_HeightRatio))
