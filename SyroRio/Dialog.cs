@@ -92,8 +92,7 @@ namespace SyroRio
 
       public int AnsRetry
       {
-         // vbContinue is 0x10, that is 16, the same code the Retry click handlers set.
-         get { return vbContinue; }
+         get { return 16; }
       }
 
       public int BtnAbort
@@ -133,22 +132,22 @@ namespace SyroRio
 
       public int IdInformation
       {
-         get { return 1; }
+         get { return vbInformation; }
       }
 
       public int IdQuestion
       {
-         get { return 2; }
+         get { return vbQuestion; }
       }
 
       public int IdExclamation
       {
-         get { return 4; }
+         get { return vbExclamation; }
       }
 
       public int IdCritical
       {
-         get { return 8; }
+         get { return vbCritical; }
       }
 
       /// <summary>
@@ -200,7 +199,7 @@ namespace SyroRio
       {
          // This is read first because labels set by ButtonLabels stay in the form's static fields
          // until that form closes.
-         bool bWithButtons = (frmMsg.btn1Label.Length > 0 || frmMsg.btn1Label.Length > 0 || frmMsg.btn2Label.Length > 0);
+         bool bWithButtons = (frmMsg.btn1Label.Length > 0 || frmMsg.btn2Label.Length > 0 || frmMsg.btn3Label.Length > 0);
          // Reference: http://msdn.microsoft.com/en-us/library/y7a08wd4.aspx
          //            Illicet constants
 
@@ -277,10 +276,8 @@ namespace SyroRio
                {
                   btns -= vbCancel;
                   frmMsg.btn2Label = "Cancel";
-                  #region zz
                   if (frmMsg.defButton == 12)
                      frmMsg.defButton = 14;
-                  #endregion
                }
                if (btns >= vbNo)
                {
@@ -293,10 +290,8 @@ namespace SyroRio
                   {
                      frmMsg.btn2Label = "No";
                      frmMsg.btn3Label = "Cancel";
-                     #region zz
                      if (frmMsg.defButton == 13)
                         frmMsg.defButton = 14;
-                     #endregion
                   }
                }
                if (btns >= vbYes)
@@ -310,7 +305,6 @@ namespace SyroRio
          // Process the components of icons and set the return values
          switch (iCons)
          {
-            #region zz
             // Any iCons value other than 1, 2, 4 or 8, including a sum such as 3, shows no icon
             // (boxType 0).
             case vbInformation:
@@ -328,7 +322,6 @@ namespace SyroRio
             default:
                frmMsg.boxType = 0;
                break;
-            #endregion
          }
 
          //

@@ -181,7 +181,7 @@ namespace SyroRio
                // The label starts one higher than autoClose. With 4 it reads OK (5), then each
                // 1000 ms tick shows 4, 3, 2 and 1, and the fifth tick closes the form, about 5
                // seconds after Load.
-               button2.Text = "OK (" + (autoClose + 0 + 1).ToString("#0") + ")";
+               button2.Text = "OK (" + (autoClose + 1).ToString("#0") + ")";
                button2.Visible = true;
                button3.Visible = false;
             }
@@ -425,7 +425,7 @@ namespace SyroRio
          button3.BackColor = Color.LightBlue;
       }
 
-      #region zz
+      #region Countdown
       /// <summary>
       /// This runs every 1000 ms. The count goes on button1 when it is the default, otherwise on
       /// button2. At zero the form closes with iAnswer 0, so Dialog picks the answer from the
