@@ -114,8 +114,7 @@ namespace TortaRa
       }
       string pathToExe = @"SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\MSACCESS.EXE";
       string msaccesspath = null;
-      RegistryKey oKey = null;
-      oKey = Registry.LocalMachine.OpenSubKey(pathToExe, false);
+      RegistryKey oKey = Registry.LocalMachine.OpenSubKey(pathToExe, false);
       if (oKey?.GetValue("Path") != null)
       {
         // The App Paths "Path" value is the Access install folder. A folder under "Program Files
