@@ -237,7 +237,7 @@ Err_V4:
         Dim InfFil As Integer
         Dim INFfilename As String
         Dim WhatsNewtxt As String
-        Dim TempWhatsNew As String
+        Dim DownloadFiletxt As String
         Dim tmpstr As String
         Dim FileSizeMB As Double
         Dim RC As Integer
@@ -305,10 +305,10 @@ Err_V4:
         ' the caller. A missing key gives the default "10", which becomes 10.0.
         FileSizeMB = CDbl(Left(tmpstr, RC))
 
-        TempWhatsNew = New String(Chr(1), 512) '512 byte arbitary size string
+        DownloadFiletxt = New String(Chr(1), 512) '512 byte arbitary size string
         'Get a working file name from the recently read working .inf file
-        RC = GetPrivateProfileString("Version", "DownloadFile", InstallStub & ".exe", TempWhatsNew, Len(TempWhatsNew), My.Application.Info.DirectoryPath & INFfilename)
-        TempWhatsNew = Left(TempWhatsNew, RC)
+        RC = GetPrivateProfileString("Version", "DownloadFile", InstallStub & ".exe", DownloadFiletxt, Len(DownloadFiletxt), My.Application.Info.DirectoryPath & INFfilename)
+        DownloadFiletxt = Left(DownloadFiletxt, RC)
         'end of prethe current application exe must be built from the current .inf file on the web site
 
         tmpstr = New String(Chr(1), 512) '512 byte arbitary size string

@@ -66,7 +66,7 @@ Public Class fData
 
             ' RowIndex is zero-based, so row 0 is drawn as "1". Numbers are right-aligned in the
             ' 40-wide rectangle, so their last digit sits 55 pixels from the row's left edge.
-            e.Graphics.DrawString(CDbl(e.RowIndex.ToString(System.Globalization.CultureInfo.CurrentUICulture)) + 1, dtaGrid.DefaultCellStyle.Font, myBrush, myRulesRectangle, sf)
+            e.Graphics.DrawString((e.RowIndex + 1).ToString(), dtaGrid.DefaultCellStyle.Font, myBrush, myRulesRectangle, sf)
 
         End Using
         sf.Dispose()
@@ -126,9 +126,8 @@ Public Class fData
                 rs.Close()
                 cn.Close()
             Catch
-                ' Errors are swallowed so closing never fails. State 1 means the connection is
-                ' open.
-                If cn.State = 1 Then
+                ' Errors are swallowed so closing never fails.
+                If cn.State = ObjectStateEnum.adStateOpen Then
                     cn.Close()
                 End If
 

@@ -88,9 +88,8 @@ Public Class fDoc
                 rs.Close()
                 cn.Close()
             Catch
-                ' Errors are swallowed so closing never fails. State 1 means the connection is
-                ' open.
-                If cn.State = 1 Then
+                ' Errors are swallowed so closing never fails.
+                If cn.State = ObjectStateEnum.adStateOpen Then
                     cn.Close()
                 End If
 

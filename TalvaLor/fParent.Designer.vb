@@ -70,7 +70,7 @@ Partial Class fParent
         Me.paStatusLabel = New System.Windows.Forms.ToolStripStatusLabel()
         Me.paProgressBar = New System.Windows.Forms.ToolStripProgressBar() With {.Visible = False}
         Me.paOpenFile = New System.Windows.Forms.OpenFileDialog()
-        Me.paTimer = New System.Windows.Forms.Timer(Me.components) With {.Interval = 15}
+        Me.paTimer = New System.Windows.Forms.Timer(Me.components) With {.Interval = FadePace}
         Me.tileTimer = New System.Windows.Forms.Timer(Me.components) With {.Interval = 100}
         Me.ShapeContainer1 = New Microsoft.VisualBasic.PowerPacks.ShapeContainer()
         Me.Rect = New Microsoft.VisualBasic.PowerPacks.RectangleShape()

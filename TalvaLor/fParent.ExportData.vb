@@ -336,8 +336,8 @@ Partial Public Class fParent
                 ' NewSheet is True only when a new Excel instance was started, so its fresh
                 ' workbook needs a file name. An attached workbook is saved in place.
                 Try
-                    ' Format 52 is the macro-enabled Open XML workbook, matching the .xlsm name.
-                    xlWkBk.SaveAs(FileName:=AppData & "MELSAVIA DB Utility.xlsm", FileFormat:=52, CreateBackup:=False)
+                    ' The macro-enabled Open XML workbook format matches the .xlsm name.
+                    xlWkBk.SaveAs(FileName:=AppData & "MELSAVIA DB Utility.xlsm", FileFormat:=xlOpenXMLWorkbookMacroEnabled, CreateBackup:=False)
                 Catch
                     xlWkBk.Save()
                 End Try

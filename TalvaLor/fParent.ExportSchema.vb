@@ -22,12 +22,12 @@ Partial Public Class fParent
         Dim xlSheet As Object
         Dim AppWasOff As Boolean = False
 
-        ' busyClosing blocks re-entry while DoEvents lets the UI run. Every exit below must reset
+        ' busyExporting blocks re-entry while DoEvents lets the UI run. Every exit below must reset
         ' it, or later exports are refused.
-        If busyClosing Then
+        If busyExporting Then
             Exit Sub
         End If
-        busyClosing = True
+        busyExporting = True
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         With paStatusLabel
             .Text = "Preparing MS Excel"
@@ -99,7 +99,7 @@ Partial Public Class fParent
         Try
             ' Excel limits sheet names to 31 characters, so 24 characters plus " schema" (7) fits
             ' exactly. A duplicate or invalid name throws, and the handler releases every
-            ' reference and clears busyClosing before leaving.
+            ' reference and clears busyExporting before leaving.
             xlSheet.Name = Strings.Left(thisDoc.Text, 24) & " schema"
         Catch ex As Exception
             msgBox.Box("I cannot add the worksheet '" & thisDoc.Text & " schema'" & vbNewLine & "(It may exist already)", _
@@ -109,7 +109,7 @@ Partial Public Class fParent
             xlBook = Nothing
             xlBooks = Nothing
             xlApp = Nothing
-            busyClosing = False
+            busyExporting = False
             Exit Sub
         End Try
 
@@ -146,7 +146,7 @@ Partial Public Class fParent
                     .Text = "Export Database Shema terminated"
                     Application.DoEvents()
                 End With
-                busyClosing = False
+                busyExporting = False
                 Exit Sub
             End If
             ' Data starts under the header row 4. Item 0 goes to row 5, and item 9 to row 14.
@@ -185,24 +185,24 @@ Partial Public Class fParent
                         .Cells(4, j).Interior.Color = Blue
                         .Cells(4, j).Font.Color = Yellow
                         .Cells(4, j).Font.Bold = True
-                        .Cells(4, j).Borders(7).LineStyle = 1 ' Edge Left
-                        .Cells(4, j).Borders(7).Color = Pearl
-                        .Cells(4, j).Borders(10).LineStyle = 1 ' Edge Right
-                        .Cells(4, j).Borders(10).Color = Pearl
+                        .Cells(4, j).Borders(xlEdgeLeft).LineStyle = xlContinuous
+                        .Cells(4, j).Borders(xlEdgeLeft).Color = Pearl
+                        .Cells(4, j).Borders(xlEdgeRight).LineStyle = xlContinuous
+                        .Cells(4, j).Borders(xlEdgeRight).Color = Pearl
                     Next
                     ' This spans row 5 to 5 + Count - 1, so 10 items give rows 5 to 14. With no
                     ' items the corners are rows 5 and 4, and the range also takes in the header
                     ' row.
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(7).LineStyle = 1 ' Edge Left
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(7).Color = Grey
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(10).LineStyle = 1 ' Edge Right
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(10).Color = Grey
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(9).LineStyle = 1 ' Edge Bottom
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(9).Color = Grey
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(11).LineStyle = 1 ' Inside Vertical
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(11).Color = Grey
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(12).LineStyle = 1 ' Inside Horizontal
-                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(12).Color = Grey
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlEdgeLeft).LineStyle = xlContinuous
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlEdgeLeft).Color = Grey
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlEdgeRight).LineStyle = xlContinuous
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlEdgeRight).Color = Grey
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlEdgeBottom).LineStyle = xlContinuous
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlEdgeBottom).Color = Grey
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlInsideVertical).LineStyle = xlContinuous
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlInsideVertical).Color = Grey
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlInsideHorizontal).LineStyle = xlContinuous
+                    .Range(.Cells(5, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).Borders(xlInsideHorizontal).Color = Grey
                     .Range(.Cells(1, 1), .Cells(5 + thisDoc.SchemaTableList.Items.Count - 1, thisDoc.SchemaTableList.Columns.Count)).WrapText = False
                     .Cells.EntireColumn.AutoFit()
 
@@ -222,12 +222,11 @@ Partial Public Class fParent
 
             Me.Cursor = Cursors.Default
             paStatusLabel.Text = "Waking up MS Excel"
-            ' Only a workbook this run created is saved under AppData. FileFormat 52 is the
-            ' macro-enabled format matching the .xlsm name. If SaveAs fails, a plain Save is
-            ' tried.
+            ' Only a workbook this run created is saved under AppData, in the macro-enabled format
+            ' matching the .xlsm name. If SaveAs fails, a plain Save is tried.
             If AppWasOff Then
                 Try
-                    xlBook.SaveAs(FileName:=AppData & "MELSAVIA DB Utility.xlsm", FileFormat:=52, CreateBackup:=False)
+                    xlBook.SaveAs(FileName:=AppData & "MELSAVIA DB Utility.xlsm", FileFormat:=xlOpenXMLWorkbookMacroEnabled, CreateBackup:=False)
                 Catch
                     xlBook.Save()
                 End Try
@@ -261,7 +260,7 @@ Partial Public Class fParent
             .Text = "Database Data Export completed"
             Application.DoEvents()
         End With
-        busyClosing = False
+        busyExporting = False
 
     End Sub
 

@@ -156,7 +156,7 @@ Partial Public Class fParent
 								rstP.Close()
 								Dim S As Boolean = False
 								Try
-									rstP.Open("SELECT * FROM [" & TableName & "]", connP, 2, -1)
+									rstP.Open("SELECT * FROM [" & TableName & "]", connP, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockUnspecified)
 									If Not rstP.EOF Then S = True
 									rstP.Close()
 								Catch
@@ -265,9 +265,9 @@ Partial Public Class fParent
 LoadTable:
 				'Now we have a good Temp table structure we can download data into it
 				connP.Open("", "", "", -1)
-				' Static cursor (3) with optimistic locking (3) so AddNew/Update can write. Values
+				' Static cursor with optimistic locking so AddNew/Update can write. Values
 				' are copied by ordinal, so the local columns must follow tdf.Fields order.
-				rstP.Open("Select * FROM [" & TableName & "]", connP, 3, 3, -1)
+				rstP.Open("Select * FROM [" & TableName & "]", connP, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic, -1)
 				Dim fld1 As Integer
 				r = 0
 				Do Until tdf.EOF

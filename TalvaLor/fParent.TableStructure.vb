@@ -19,9 +19,8 @@ Partial Public Class fParent
         Dim dTbleSchema As DataTable = Nothing
         Dim oRow As DataRow
         Dim iColTotal As Integer
-        ' Assigning Nothing to an Integer gives 0, so column 0 is used as the ordinal when no
-        ' schema column name contains "ORDINAL".
-        Dim iColDatatypeIndex As Integer = Nothing
+        ' Column 0 is used as the ordinal when no schema column name contains "ORDINAL".
+        Dim iColOrdinalIndex As Integer = 0
         Dim iCol As Integer
         Dim iRow As Integer
         Dim sColumnArray() As String
@@ -38,7 +37,7 @@ Partial Public Class fParent
         Select Case dbType
 
 
-            Case Is = 1 'MSSQL
+            Case DBTypeEnum.MSAccess
                 tSchema = cn   'Server
                 ' An ADO.NET connection throws if Open is called while it is already open, so any
                 ' open state is closed first to get a fresh connection.
@@ -64,7 +63,7 @@ Partial Public Class fParent
                         fNew.SchemaTableList.Columns.Add(oCol.ColumnName, 100, HorizontalAlignment.Left)
                         'From the Colums collection of the table.
                         If UCase(oCol.ColumnName) Like "*ORDINAL*" Then
-                            iColDatatypeIndex = iCol
+                            iColOrdinalIndex = iCol
                         End If
                         iCol = iCol + 1
                     Next
@@ -83,7 +82,7 @@ Partial Public Class fParent
                             Next
                             ' With Option Strict Off, the string ordinal is converted to a number
                             ' for this comparison.
-                            If iCol = sColumnArray(iColDatatypeIndex) Then
+                            If iCol = sColumnArray(iColOrdinalIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
                             End If
@@ -106,7 +105,7 @@ Partial Public Class fParent
                 End Try
 
 
-            Case Is = 2 'MySQL
+            Case DBTypeEnum.MySQL
 
                 tSchema = cnMySQL   'Server
                 If tSchema.State = ConnectionState.Open Then
@@ -131,7 +130,7 @@ Partial Public Class fParent
                         fNew.SchemaTableList.Columns.Add(oCol.ColumnName, 100, HorizontalAlignment.Left)
                         'From the Colums collection of the table.
                         If UCase(oCol.ColumnName) Like "*ORDINAL*" Then
-                            iColDatatypeIndex = iCol
+                            iColOrdinalIndex = iCol
                         End If
                         iCol = iCol + 1
                     Next
@@ -144,7 +143,7 @@ Partial Public Class fParent
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
                             Next
-                            If iCol = sColumnArray(iColDatatypeIndex) Then
+                            If iCol = sColumnArray(iColOrdinalIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
                             End If
@@ -162,7 +161,7 @@ Partial Public Class fParent
                     Exit Sub
                 End Try
 
-            Case Is = 3 'MS SQL Server (2005)  Use default connection string
+            Case DBTypeEnum.SQLServer
 
                 tSchema = cnSQLSvr 'Server
                 If tSchema.State = ConnectionState.Open Then
@@ -185,7 +184,7 @@ Partial Public Class fParent
                         fNew.SchemaTableList.Columns.Add(oCol.ColumnName, 100, HorizontalAlignment.Left)
                         'From the Colums collection of the table.
                         If UCase(oCol.ColumnName) Like "*ORDINAL*" Then
-                            iColDatatypeIndex = iCol
+                            iColOrdinalIndex = iCol
                         End If
                         iCol = iCol + 1
                     Next
@@ -198,7 +197,7 @@ Partial Public Class fParent
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
                             Next
-                            If iCol = sColumnArray(iColDatatypeIndex) Then
+                            If iCol = sColumnArray(iColOrdinalIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
                             End If
@@ -217,7 +216,7 @@ Partial Public Class fParent
                 End Try
 
 
-            Case Is = 4 'Azure
+            Case DBTypeEnum.SQLAzure
                 ' Same flow as the SQL Server branch, using the Azure connection.
                 tSchema = cnSQLAzure   'Server
                 If tSchema.State = ConnectionState.Open Then
@@ -238,7 +237,7 @@ Partial Public Class fParent
                         fNew.SchemaTableList.Columns.Add(oCol.ColumnName, 100, HorizontalAlignment.Left)
                         'From the Colums collection of the table.
                         If UCase(oCol.ColumnName) Like "*ORDINAL*" Then
-                            iColDatatypeIndex = iCol
+                            iColOrdinalIndex = iCol
                         End If
                         iCol = iCol + 1
                     Next
@@ -251,7 +250,7 @@ Partial Public Class fParent
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
                             Next
-                            If iCol = sColumnArray(iColDatatypeIndex) Then
+                            If iCol = sColumnArray(iColOrdinalIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
                             End If
@@ -270,7 +269,7 @@ Partial Public Class fParent
                 End Try
 
 
-            Case Is = 5 'ODBC
+            Case DBTypeEnum.ODBC
                 'created an ODBCConn in Access with an Access DataBase
                 '-----------------------------------------------------
                 '  Goal is to:
@@ -438,7 +437,7 @@ Partial Public Class fParent
                         fNew.SchemaTableList.Columns.Add(oCol.ColumnName, 100, HorizontalAlignment.Left)
                         'From the Colums collection of the table.
                         If UCase(oCol.ColumnName) Like "*ORDINAL*" Then
-                            iColDatatypeIndex = iCol
+                            iColOrdinalIndex = iCol
                         End If
                         iCol = iCol + 1
                     Next
@@ -451,7 +450,7 @@ Partial Public Class fParent
                             For iRow = 0 To iColTotal - 1 'each column in row
                                 sColumnArray(iRow) = Convert.ToString(oRow(iRow))
                             Next
-                            If iCol = sColumnArray(iColDatatypeIndex) Then
+                            If iCol = sColumnArray(iColOrdinalIndex) Then
                                 li = New ListViewItem(sColumnArray)
                                 fNew.SchemaTableList.Items.Add(li)
                             End If

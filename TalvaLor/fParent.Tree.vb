@@ -41,7 +41,6 @@ Partial Public Class fParent
     End Sub
     Public Function TreeScrollBar() As Boolean
         Dim rValue As Boolean = False, si As New SCROLLINFO
-        Const SB_HORZ As Integer = 0
         Static running As Boolean
 
         ' Nested calls, such as those from DoEvents, return False at once.
@@ -50,8 +49,8 @@ Partial Public Class fParent
         Application.DoEvents()
 
         si.cbSize = Marshal.SizeOf(si)
-        ' 1 is SIF_RANGE, so only nMin and nMax are filled.
-        si.fMask = 1
+        ' Only nMin and nMax are filled.
+        si.fMask = SIF_RANGE
         If GetScrollInfo(DBView.Handle, SB_HORZ, si) Then
             If si.nMax > 0 Then
                 ' nMax is the content width; the margin leaves room for scroll bars.

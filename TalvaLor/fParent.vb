@@ -1,6 +1,5 @@
 Imports System.Data
 Imports System.Data.OleDb
-Imports JaldeTor.NET
 Imports TBFSendMail.Sender
 Imports System.Threading
 Imports System.IO
@@ -145,7 +144,7 @@ Partial Public Class fParent
         ' is disposed and End stops the application.
         If Me.Opacity > 0.01 Then
             e.Cancel = True
-            paTimer.Interval = 15
+            paTimer.Interval = FadePace
             paTimer.Enabled = True
         Else
             paTimer.Enabled = False
@@ -325,7 +324,7 @@ RED4:
             Me.Cursor = Cursors.WaitCursor
 
             ' Now Open the database
-            dbType = 1
+            dbType = DBTypeEnum.MSAccess
             cn.Open()
             BuildTree()
             Me.paStatusLabel.Text = "Left Click on a table name to see its contents - Right Click on a table name to see its structure"

@@ -9,7 +9,7 @@ Public Class fSQLAzure
         Dim sSQL As String = "SELECT * FROM [" & txtDatabase.Text & "]"
         dbPath = "\" & txtDatabase.Text & "."
         Try
-            dbType = 4
+            dbType = DBTypeEnum.SQLAzure
             fParent.paStatusLabel.Text = "Left Click on a table name to see its contents - Right Click on a table name to see its structure"
             Application.DoEvents()
 
@@ -75,8 +75,8 @@ Public Class fSQLAzure
     Private Sub fSQLAzure_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Dim sHash As String = ""
 
-        For Each [oF] As Form In fParent.MdiChildren
-            [oF].Close()
+        For Each ChildForm As Form In fParent.MdiChildren
+            ChildForm.Close()
         Next
 
         txtPort.Text = GetSetting("MELSAVIA DB Utility", "SQL Azure", "Port", "1433")

@@ -89,7 +89,7 @@ Module modMain
     ' 
     Public Forms As Hashtable = New Hashtable
     Public sessionDebug As Boolean = False
-    Public busyClosing As Boolean = False
+    Public busyExporting As Boolean = False
     Public LastTile As Integer = -1
     Public dbPath As String = ""
     Public objDBcommand As New Data.OleDb.OleDbCommand
