@@ -500,18 +500,16 @@ NewEnd:
 #Disable Warning BC42106 ' Function doesn't return a value on all code paths
   ' Asynchronously download the file.
   Private Sub cmdDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDownload.Click
-    Dim tmpchar1 As String = ""
-    Dim tmpint1 As Integer = 1
-    Dim tmpint2 As Integer = 0
+    Dim iSlashPos As Integer = 1
     cmdDownload.Enabled = False
-    tmpint1 = InStr(tmpint1, DwnLoadPath.Text, "\")
-    Do While tmpint1 > 0
-      tmpint1 = InStr(tmpint1, DwnLoadPath.Text, "\")
-      If tmpint1 > 0 Then
-        If Not Directory.Exists(Strings.Left(DwnLoadPath.Text, tmpint1)) Then
-          MkDir(Strings.Left(DwnLoadPath.Text, tmpint1))
+    iSlashPos = InStr(iSlashPos, DwnLoadPath.Text, "\")
+    Do While iSlashPos > 0
+      iSlashPos = InStr(iSlashPos, DwnLoadPath.Text, "\")
+      If iSlashPos > 0 Then
+        If Not Directory.Exists(Strings.Left(DwnLoadPath.Text, iSlashPos)) Then
+          MkDir(Strings.Left(DwnLoadPath.Text, iSlashPos))
         End If
-        tmpint1 += 1
+        iSlashPos += 1
       End If
     Loop
 
@@ -635,9 +633,9 @@ NewEnd:
 
     Stopper = 0
     CheckAll = False
-    Dim ovactr As Integer
-    Dim ovbctr As Integer
-    Dim ovb1 As String
+    Dim iPwdChar As Integer
+    Dim iFieldStart As Integer
+    Dim sPwdField As String
     Dim WebLocation0 As String
 
     '  stopper "0" means this program did not update the EXE
@@ -672,7 +670,7 @@ NewEnd:
       Dim resp As System.Net.HttpWebResponse = CType(req.GetResponse(), System.Net.HttpWebResponse)
       Dim stream As Stream = resp.GetResponseStream()
       Dim reader As New StreamReader(stream)
-      Dim s2 As String = reader.ReadToEnd()
+      Dim sLink As String = reader.ReadToEnd()
       reader.Close()
       resp.Close()
 
@@ -685,39 +683,39 @@ NewEnd:
       Dim ctr As Integer = 1
 
       Do While ctr > 0
-        ovbctr = ctr
-        ctr = InStr(ctr, s2, ",", vbBinaryCompare)
-        If ctr = 0 Then ctr = Len(s2) + 1
+        iFieldStart = ctr
+        ctr = InStr(ctr, sLink, ",", vbBinaryCompare)
+        If ctr = 0 Then ctr = Len(sLink) + 1
         If Len(PortNum) = 0 Then
-          PortNum = Mid(s2, ovbctr, ctr - ovbctr)
+          PortNum = Mid(sLink, iFieldStart, ctr - iFieldStart)
           If PortNum = "" Then PortNum = "21"
           If Not IsNumeric(PortNum) Then
             GoTo OutOfVerChk
           End If
         ElseIf Len(FTPaddr) = 0 Then
-          FTPaddr = Mid(s2, ovbctr, ctr - ovbctr)
+          FTPaddr = Mid(sLink, iFieldStart, ctr - iFieldStart)
           If FTPaddr = "" Then
             GoTo OutOfVerChk
           End If
         ElseIf Len(UserName) = 0 Then
-          UserName = Mid(s2, ovbctr, ctr - ovbctr)
+          UserName = Mid(sLink, iFieldStart, ctr - iFieldStart)
           If UserName = "" Then
             GoTo OutOfVerChk
           End If
         ElseIf Len(Pwd) = 0 Then
-          ovb1 = Mid(s2, ovbctr, ctr - ovbctr)
-          If ovb1 = "" Then GoTo OutOfVerChk
-          For ovactr = Len(ovb1) To 1 Step -1
-            Pwd &= Mid(ovb1, ovactr, 1)
-          Next ovactr
+          sPwdField = Mid(sLink, iFieldStart, ctr - iFieldStart)
+          If sPwdField = "" Then GoTo OutOfVerChk
+          For iPwdChar = Len(sPwdField) To 1 Step -1
+            Pwd &= Mid(sPwdField, iPwdChar, 1)
+          Next iPwdChar
         ElseIf Len(FTPpath01) = 0 Then
-          FTPpath01 = Mid(s2, ovbctr, ctr - ovbctr)
+          FTPpath01 = Mid(sLink, iFieldStart, ctr - iFieldStart)
           If FTPpath01 = "" Then FTPpath01 = "/"
         ElseIf Len(FTPpath02) = 0 Then
-          FTPpath02 = Mid(s2, ovbctr, ctr - ovbctr)
+          FTPpath02 = Mid(sLink, iFieldStart, ctr - iFieldStart)
           If FTPpath02 = "" Then FTPpath02 = "/"
         End If
-        If ctr < Len(s2) Then
+        If ctr < Len(sLink) Then
           ctr += 1
         Else
           ctr = 0
@@ -760,11 +758,11 @@ OutOfVerChk:
   End Function
 
   Public Sub SetLocalProg(ByVal vLocalEXE As String)
-    Dim Inttmp1 As Integer
+    Dim iExtLen As Integer
     LocalEXE = vLocalEXE
-    Inttmp1 = InStrRev(LocalEXE, ".")
-    Inttmp1 = 1 + Len(LocalEXE) - Inttmp1
-    If 4 <> Inttmp1 And 6 <> Inttmp1 Then
+    iExtLen = InStrRev(LocalEXE, ".")
+    iExtLen = 1 + Len(LocalEXE) - iExtLen
+    If 4 <> iExtLen And 6 <> iExtLen Then
       LocalEXE &= ".exe"
     End If
   End Sub
