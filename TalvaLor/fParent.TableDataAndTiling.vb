@@ -120,7 +120,7 @@ Partial Public Class fParent
 				Dim sSQL As String = "CREATE TABLE [" & TableName & "] ("
 				' TopLimit is applied here, so the local copy holds at most the first N rows. The
 				' forward-only read-only recordset is walked once by the copy loop.
-				Dim tdf As DAO.Recordset = gdbCurrentDB.OpenRecordset("SELECT " & TopLimit & "* FROM [" & TableName & "] ", DAO.RecordsetTypeEnum.dbOpenForwardOnly, DAO.RecordsetOptionEnum.dbReadOnly)
+				Dim rstSource As DAO.Recordset = gdbCurrentDB.OpenRecordset("SELECT " & TopLimit & "* FROM [" & TableName & "] ", DAO.RecordsetTypeEnum.dbOpenForwardOnly, DAO.RecordsetOptionEnum.dbReadOnly)
 				Dim connP As New ADODB.Connection
 				Dim rstP As New ADODB.Recordset
 
@@ -154,17 +154,17 @@ Partial Public Class fParent
 						Do Until rstP.EOF
 							If UCase(TableName) = UCase(rstP.Fields(2).Value) Then
 								rstP.Close()
-								Dim S As Boolean = False
+								Dim bHasRows As Boolean = False
 								Try
 									rstP.Open("SELECT * FROM [" & TableName & "]", connP, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockUnspecified)
-									If Not rstP.EOF Then S = True
+									If Not rstP.EOF Then bHasRows = True
 									rstP.Close()
 								Catch
 								End Try
 								connP.Close()
-								If S Then
+								If bHasRows Then
 									msgBox.Box("I have already processed table '" & TableName & "'", "ODBC", msgBox.BtnOK, msgBox.IdInformation)
-									tdf.Close()
+									rstSource.Close()
 									fDta.Close()
 									Exit Sub
 								End If
@@ -183,10 +183,10 @@ Partial Public Class fParent
 
 
 				If Not System.IO.File.Exists("C:\Temp\MELSAVIA ODBC Data.accdb") Then
-					Dim retc As New ADOX.Catalog
-					retc.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=C:\Temp\MELSAVIA ODBC Data.accdb;")
+					Dim ADOXCatalogObject As New ADOX.Catalog
+					ADOXCatalogObject.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=C:\Temp\MELSAVIA ODBC Data.accdb;")
 					If sessionDebug Then msgBox.Box("Database Created Successfully", "ODBC", msgBox.BtnOK, msgBox.IdInformation)
-					retc = Nothing
+					ADOXCatalogObject = Nothing
 					connP.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=C:\Temp\MELSAVIA ODBC Data.accdb;"
 					cn.ConnectionString = connP.ConnectionString
 				End If
@@ -194,7 +194,7 @@ Partial Public Class fParent
 				' Builds Jet DDL from the source fields. Text sizes are clamped to 1..255: size 0
 				' becomes Text(1) and 300 becomes Text(255). Unlisted types use the same text
 				' rule.
-				For Each Fld As DAO.Field In tdf.Fields
+				For Each Fld As DAO.Field In rstSource.Fields
 					sSQL = sSQL & "[" & Fld.Name & "] "
 					Select Case Fld.Type
 						Case DAO.DataTypeEnum.dbText
@@ -266,11 +266,11 @@ LoadTable:
 				'Now we have a good Temp table structure we can download data into it
 				connP.Open("", "", "", -1)
 				' Static cursor with optimistic locking so AddNew/Update can write. Values
-				' are copied by ordinal, so the local columns must follow tdf.Fields order.
+				' are copied by ordinal, so the local columns must follow rstSource.Fields order.
 				rstP.Open("Select * FROM [" & TableName & "]", connP, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic, -1)
 				Dim fld1 As Integer
 				r = 0
-				Do Until tdf.EOF
+				Do Until rstSource.EOF
 					'Do the mdb records first ine by one
 					r = r + 1
 					' The status bar and message pump are refreshed every 10 records, not on each
@@ -280,17 +280,17 @@ LoadTable:
 						Application.DoEvents()
 					End If
 					rstP.AddNew()
-					For fld1 = 0 To tdf.Fields.Count - 1
-						rstP.Fields(fld1).Value = tdf.Fields(fld1).Value
+					For fld1 = 0 To rstSource.Fields.Count - 1
+						rstP.Fields(fld1).Value = rstSource.Fields(fld1).Value
 					Next fld1
 					rstP.Update()
-					tdf.MoveNext()
+					rstSource.MoveNext()
 				Loop
 
 				paStatusLabel.Text = "Loaded temporary database with " & Format(r, "###,###,##0") & " record" & IIf(r = 1, "", "s")
 				Application.DoEvents()
 
-				tdf.Close()
+				rstSource.Close()
 				rstP.Close()
 				connP.Close()
 				If sessionDebug Then msgBox.Box("Temporary table populated successfully", "ODBC", msgBox.BtnOK, msgBox.IdInformation)

@@ -54,7 +54,7 @@ Partial Public Class fParent
 
     Private Sub fParent_Load(ByVal sender As Object, ByVal e As System.EventArgs) _
     Handles MyBase.Load
-        Dim ueEx As TBFSendMail.Sender
+        Dim mailSender As TBFSendMail.Sender
 
 
         ' The form is the child - the canvas it is on is the parent
@@ -95,8 +95,8 @@ Partial Public Class fParent
         End Try
 
         ' Send a Global Email that we are starting
-        ueEx = New TBFSendMail.Sender
-        ueEx.Mailer("TBF DB Utility", "On " & Format(Now(), "yyyy-MM-dd") & " at " & Format(Now(), "HH:mm") & " TBF DB Utility Vn " & modMain.myBuildInfo.FileVersion & " started by " & GetUserName(), "owner@mail.example", "", "", "", False, "sender@company.example", "info@company.example", "<password>", "imap.invictanet.com", True, 587)
+        mailSender = New TBFSendMail.Sender
+        mailSender.Mailer("TBF DB Utility", "On " & Format(Now(), "yyyy-MM-dd") & " at " & Format(Now(), "HH:mm") & " TBF DB Utility Vn " & modMain.myBuildInfo.FileVersion & " started by " & GetUserName(), "owner@mail.example", "", "", "", False, "sender@company.example", "info@company.example", "<password>", "imap.invictanet.com", True, 587)
 
         fSplashScreen.Visible = False
         fSplashScreen.Close()

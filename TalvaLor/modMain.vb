@@ -228,7 +228,7 @@ Module modMain
 
         Dim rk As RegistryKey = Nothing
         Dim valName As String = String.Empty
-        Dim valYou As String = String.Empty
+        Dim valValue As String = String.Empty
         Dim verMaj As Integer = 0
 
         Try
@@ -239,10 +239,10 @@ Module modMain
             End If
 
             'Get the value for the given value key name.
-            valYou = rk.GetValue(valName)
+            valValue = rk.GetValue(valName)
 
             'output the value
-            Dim a() As String = valYou.Split(".")
+            Dim a() As String = valValue.Split(".")
             Return CInt(a(a.Length - 1))
 
         Catch ex As Exception

@@ -2,7 +2,7 @@ Namespace My
 
     Partial Friend Class MyApplication
 
-        Private Sub myapplication_startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
+        Private Sub MyApplication_Startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
             Dim splashText As String
             Dim sysInfo As New WMI
             My.Forms.fSplashScreen.Show()
