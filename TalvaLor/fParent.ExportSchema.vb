@@ -7,7 +7,7 @@ Imports System.Drawing.Printing
 Partial Public Class fParent
     Inherits System.Windows.Forms.Form
 
-#Region " SQL Server - Schema file to Excel file "
+#Region " Schema to Excel file "
 
     Private Sub ExportSchema()
         Dim i As Integer

@@ -191,7 +191,6 @@ Module modUpdateCheck
                                Optional AsAdmin As Boolean = False,
                                Optional SaySo As Boolean = True) _
             As Boolean
-        Dim myProcess As New Process
         Dim hwnd As Integer
         Dim RetVal As Boolean
         Dim lResult As Integer
